@@ -1,0 +1,289 @@
+Imports System.Data.OleDb
+Imports System.Threading
+
+Imports System.Drawing.Printing
+Imports System.Security.Cryptography.X509Certificates
+Imports System.Security.Cryptography
+Imports System.Net.Mime
+Imports System.Net.Sockets
+Imports System.Net.Security
+
+
+Imports TTexter.DataBase
+Imports System.Drawing.Drawing2D
+
+Imports System.Windows.Forms.PrintPreviewDialog
+Imports System.Drawing.Printing.PrintDocument
+
+
+Partial Public Class Form1
+    Inherits System.Windows.Forms.Form
+
+
+    Friend WithEvents TreeView1 As System.Windows.Forms.TreeView
+    Friend WithEvents Splitter1 As System.Windows.Forms.Splitter
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents SysIcon As System.Windows.Forms.NotifyIcon
+    Friend WithEvents SysIconContextMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents OpenToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExitToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StartupTimer As System.Windows.Forms.Timer
+    Friend WithEvents PageSetupToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripProgressBar1 As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents ToolStripStatusLabel1 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents PrintToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CopyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Private WithEvents MenuAdd As System.Windows.Forms.ToolStripItem
+    Private WithEvents MenuMod As System.Windows.Forms.ToolStripItem
+    Private WithEvents MenuDel As System.Windows.Forms.ToolStripItem
+    Private WithEvents MenuStat As System.Windows.Forms.ToolStripItem
+
+    Private WithEvents MenuSend As System.Windows.Forms.ToolStripItem
+    Private WithEvents MenuCopyPaste As System.Windows.Forms.ToolStripItem
+    Private WithEvents PrintMenu As System.Windows.Forms.ToolStripItem
+
+    Private WithEvents DispatchTh As DispatchThread 'the message dispatcher thread
+    Public WithEvents ViewListOfMembers As ListofMembersView
+    Private WithEvents ViewListOfGroups As ListofGroupsView
+    Private WithEvents ViewInMessages As InMessageView
+    Private WithEvents View_LogMessages As StatusMessagesView
+    Private WithEvents ViewGroup As ViewGroupPanel
+    Private WithEvents ViewMember As ViewMemberPanel
+    Public Sub New()
+
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+        With Me
+            .Text = (My.Application.Info.AssemblyName) & " v" & My.Application.Info.Version.ToString
+        End With
+        Dim Opt As CPanelOptions = CPanelOptions.Load("TTMain")
+        If Not Opt Is Nothing Then
+            If Opt.DesktopLoc.Y > 0 Then
+                Me.SuspendLayout()
+                StartPosition = FormStartPosition.Manual
+                SetDesktopBounds(Opt.DesktopLoc.X, Opt.DesktopLoc.Y, Opt.DesktopLoc.Width, Opt.DesktopLoc.Height)
+                SetDesktopLocation(Opt.Location.X, Opt.Location.Y)
+                WindowState = CType(Opt.Mode, FormWindowState)
+                Splitter1.SplitPosition = Opt.sp1Pos
+                Me.ResumeLayout(False)
+            End If
+
+        End If
+        g_Options = New TTexter.DataBase.MySettings 'Allocate our system parameters
+        g_ConfigFileName = My.Application.Info.DirectoryPath & "\" & My.Application.Info.AssemblyName & ".Config"
+        g_Options.load(g_ConfigFileName)
+        If g_Options.MimAtStartup Then
+            WindowState = FormWindowState.Minimized
+        End If
+    End Sub
+
+    Private Sub Form1_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+        StartApplication = True
+        StartupTimer.Enabled = True
+    End Sub
+
+    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If DispatchTh IsNot Nothing Then
+            DispatchTh.StopIt()
+        End If
+        If g_Options IsNot Nothing AndAlso Not g_Options.FirstTimeInit Then
+            g_Options.DispStatusStrip = StatusStrip1.Visible
+            g_Options.DispToolStrip = ToolStrip1.Visible
+            g_Options.save(g_Options.FName)
+            Dim Opt As New CPanelOptions
+            Opt.sp1Pos = Splitter1.SplitPosition
+            Opt.DesktopLoc = DesktopBounds
+            Opt.Location = DesktopLocation
+            Opt.Mode = CInt(WindowState)
+            Opt.save("TTMain")
+        End If
+    End Sub
+
+    Public Function RemoteCertificateValidationCB(ByVal sender As Object, ByVal certificate As X509Certificate, ByVal chain As X509Chain, ByVal sslPolicyErrors As SslPolicyErrors) As Boolean
+        If sslPolicyErrors = Net.Security.SslPolicyErrors.None Then
+            Return True
+        End If
+        If g_AcceptInvalidCertificates Or g_Options.SMTPAcceptInvalidCerticicate Then
+            Return True
+        End If
+        Dim CertDlg As New TTexter.Test.CertificateDlg(certificate, sslPolicyErrors)
+        If CertDlg.ShowDialog() = DialogResult.OK Then
+            If CertDlg.m_Prompt Then
+                g_Options.SMTPAcceptInvalidCerticicate = -1
+            End If
+            Return True
+        End If
+        Return False
+    End Function
+
+    Private Sub OpenDatabase()
+        If DBObj IsNot Nothing Then
+            Dim DbName As String = g_Options.DatabaseName
+            Dim Result As Integer
+            Dim FullPath As String
+            Dim Parts() As String
+            Parts = DbName.Split("\"c)
+            If Parts.Length > 1 Then
+                FullPath = g_Options.DatabaseName
+            Else
+                FullPath = My.Application.Info.DirectoryPath & "\" & g_Options.DatabaseName
+            End If
+            Result = DBObj.SetDataBaseName(FullPath)
+            If Result = -1 Then
+                MsgBox("Error Loading Database " & FullPath, MsgBoxStyle.Critical)
+                Exit Sub
+            End If
+            hTreeGroup.Nodes.Clear()
+            hTreeUser.Nodes.Clear()
+            If hContactTree IsNot Nothing Then
+                hContactTree.Nodes.Clear()
+            End If
+            FillGroupTree(hTreeGroup)
+            FillUserTree(hTreeUser)
+            If ViewListOfMembers IsNot Nothing Then
+                ViewListOfMembers.ListView1.Items.Clear()
+            End If
+            ViewListOfMembers = New ListofMembersView(hTreeUser)
+            ViewListOfMembers.Dock = DockStyle.Fill
+            AddHandler ViewListOfMembers.ItemModify, AddressOf ViewMemberModView
+            AddHandler ViewListOfMembers.SendMessage, AddressOf SendToMemberView
+            ViewListOfMembersClone = ViewListOfMembers
+            ViewListOfGroups = New ListofGroupsView(hTreeGroup)
+            ViewListOfGroups.Dock = DockStyle.Fill
+            AddHandler ViewListOfGroups.ModifyItem, AddressOf ModGroupProfile
+            AddHandler ViewListOfGroups.DeleteItem, AddressOf DelGroupProfile
+            ViewInMessages = New InMessageView(DBObj, Me)
+            ViewInMessages.Clear()
+            ViewInMessages.Dock = DockStyle.Fill
+            ViewGroup = New ViewGroupPanel(DBObj)
+            ViewGroup.Dock = DockStyle.Fill
+            AddHandler ViewGroup.ItemModify, AddressOf ViewGroupModView
+            AddHandler ViewGroup.SendMessage, AddressOf SendToGroupView
+            ViewMember = New ViewMemberPanel(DBObj)
+            ViewMember.Dock = DockStyle.Fill
+            ViewMember.m_pForm = Me
+            AddHandler ViewMember.ChangeUser, AddressOf ChangeMemberView
+            AddHandler ViewMember.GroupMenu, AddressOf ViewMemberModView
+            TreeView1.ExpandAll()
+            TreeView1.SelectedNode = hTreeIn
+        End If
+    End Sub
+
+
+    Private Sub ContextMenuStrip1_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip1.Opening
+        Dim MenuCnt As Integer = 0
+
+        ContextMenuStrip1.ShowImageMargin = False
+
+        ContextMenuStrip1.Items.Clear()
+
+        Dim Parent As String
+        Select Case TreeView1.SelectedNode.Text
+            Case "Contacts"
+                MenuAdd = ContextMenuStrip1.Items.Add("Add")
+                AddHandler MenuAdd.Click, AddressOf AddMenuItem_Click
+                MenuSend = ContextMenuStrip1.Items.Add("Send Message")
+                AddHandler MenuSend.Click, AddressOf SendMenuItem_Click
+                MenuDel = ContextMenuStrip1.Items.Add("Rename")
+                AddHandler MenuDel.Click, AddressOf RenameMenuItem_Click
+                PrintMenu = ContextMenuStrip1.Items.Add("Print " + g_Options.MemberName)
+                AddHandler PrintMenu.Click, AddressOf PrintMenuItem_Click
+            Case g_Options.MemberName
+                MenuAdd = ContextMenuStrip1.Items.Add("Add")
+                AddHandler MenuAdd.Click, AddressOf AddMenuItem_Click
+                MenuSend = ContextMenuStrip1.Items.Add("Send Message")
+                AddHandler MenuSend.Click, AddressOf SendMenuItem_Click
+                MenuDel = ContextMenuStrip1.Items.Add("Rename")
+                AddHandler MenuDel.Click, AddressOf RenameMenuItem_Click
+                PrintMenu = ContextMenuStrip1.Items.Add("Print " + g_Options.MemberName)
+                AddHandler PrintMenu.Click, AddressOf PrintMenuItem_Click
+
+                If m_PasteReady Then
+                    If m_PasteType = g_Options.MemberName Then
+                        ContextMenuStrip1.Items.Add(New ToolStripSeparator)
+                        MenuCopyPaste = ContextMenuStrip1.Items.Add("Paste Member")
+                        AddHandler MenuCopyPaste.Click, AddressOf PasteMenuItem_Click
+                    End If
+                End If
+
+            Case g_Options.GroupName
+                MenuAdd = ContextMenuStrip1.Items.Add("Add")
+                AddHandler MenuAdd.Click, AddressOf AddMenuItem_Click
+                MenuDel = ContextMenuStrip1.Items.Add("Rename")
+                AddHandler MenuDel.Click, AddressOf RenameMenuItem_Click
+                If m_PasteReady Then
+                    If m_PasteType = g_Options.GroupName Then
+                        ContextMenuStrip1.Items.Add(New ToolStripSeparator)
+                        MenuCopyPaste = ContextMenuStrip1.Items.Add("Paste Group")
+                        AddHandler MenuCopyPaste.Click, AddressOf PasteMenuItem_Click
+                    End If
+                End If
+
+            Case "Messages"
+                MenuSend = ContextMenuStrip1.Items.Add("Clear Messages")
+                AddHandler MenuSend.Click, AddressOf ClearMenuItem_Click
+            Case "Status Log"
+                MenuSend = ContextMenuStrip1.Items.Add("Clear Messages")
+                AddHandler MenuSend.Click, AddressOf ClearMenuItem_Click
+            Case Else
+                'The parameters of this case CAN BE EITHER members or groups depending on parent tree branch
+                If TreeView1.SelectedNode.Parent Is Nothing Then
+                    Exit Sub
+                End If
+                Parent = TreeView1.SelectedNode.Parent.Text
+                Select Case Parent
+                    Case "Contacts"
+                        MenuMod = ContextMenuStrip1.Items.Add("Modify")
+                        AddHandler MenuMod.Click, AddressOf ModifyMenuItem_Click
+                        MenuDel = ContextMenuStrip1.Items.Add("Delete")
+                        AddHandler MenuDel.Click, AddressOf DeleteMenuItem_Click
+                        MenuSend = ContextMenuStrip1.Items.Add("Send Message")
+                        AddHandler MenuSend.Click, AddressOf SendMenuItem_Click
+                        MenuDel = ContextMenuStrip1.Items.Add("Rename")
+                        AddHandler MenuDel.Click, AddressOf RenameMenuItem_Click
+                    Case g_Options.MemberName
+                        MenuMod = ContextMenuStrip1.Items.Add("Modify")
+                        AddHandler MenuMod.Click, AddressOf ModifyMenuItem_Click
+                        MenuDel = ContextMenuStrip1.Items.Add("Delete")
+                        AddHandler MenuDel.Click, AddressOf DeleteMenuItem_Click
+                        MenuSend = ContextMenuStrip1.Items.Add("Send Message")
+                        AddHandler MenuSend.Click, AddressOf SendMenuItem_Click
+                        MenuDel = ContextMenuStrip1.Items.Add("Rename")
+                        AddHandler MenuDel.Click, AddressOf RenameMenuItem_Click
+                        PrintMenu = ContextMenuStrip1.Items.Add("Print ")
+                        AddHandler PrintMenu.Click, AddressOf PrintMenuItem_Click
+
+                        ContextMenuStrip1.Items.Add(New ToolStripSeparator)
+                        MenuCopyPaste = ContextMenuStrip1.Items.Add("Copy Member")
+                        AddHandler MenuCopyPaste.Click, AddressOf CopyMenuItem_Click
+
+                    Case g_Options.GroupName
+                        MenuMod = ContextMenuStrip1.Items.Add("Modify")
+                        AddHandler MenuMod.Click, AddressOf ModifyMenuItem_Click
+                        MenuDel = ContextMenuStrip1.Items.Add("Delete")
+                        AddHandler MenuDel.Click, AddressOf DeleteMenuItem_Click
+                        MenuAdd = ContextMenuStrip1.Items.Add("Add Members")
+                        AddHandler MenuAdd.Click, AddressOf MembersMenuItem_Click
+                        MenuDel = ContextMenuStrip1.Items.Add("Rename")
+                        AddHandler MenuDel.Click, AddressOf RenameMenuItem_Click
+                        MenuSend = ContextMenuStrip1.Items.Add("Send Message")
+                        AddHandler MenuSend.Click, AddressOf SendMenuItem_Click
+
+                        PrintMenu = ContextMenuStrip1.Items.Add("Print Group")
+                        AddHandler PrintMenu.Click, AddressOf PrintMenuItem_Click
+                        ContextMenuStrip1.Items.Add(New ToolStripSeparator)
+                        MenuCopyPaste = ContextMenuStrip1.Items.Add("Copy Group")
+                        AddHandler MenuCopyPaste.Click, AddressOf CopyMenuItem_Click
+                End Select
+
+        End Select
+
+    End Sub
+
+    Private Sub SendToMemberView(ByRef Cmd As Integer, ByRef members As String)
+        SendToGroupView(Cmd, members)
+    End Sub
+
+End Class
