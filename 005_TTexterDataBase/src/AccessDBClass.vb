@@ -613,7 +613,7 @@ Public Class AccessDBClass
         Dim a As Integer
         Dim rowitem As System.Data.DataRow
         Dim CMD As OleDbCommand
-        Str = "Select Name,Groups from UsersTbl"
+        Str = "Select IndexID,Groups from UsersTbl"
 
         SyncLock MutxLockIt
             g_exceptionwarning = Str
@@ -640,9 +640,13 @@ Public Class AccessDBClass
                             ' byte 0 gives 0, and with Mask byte 1 gives 1.
                             Pic(a) = (Mask(a) And Pic(a))
                         Next
-                        rowitem("Groups") = Pic
+                        CMD = New OleDbCommand("Update UsersTbl Set Groups = @GROUPS WHERE IndexID = @INDEX", DbConn)
+                        CMD.Parameters.Add("@GROUPS", OleDbType.Binary, 50).Value = Pic
+                        CMD.Parameters.Add("@INDEX", OleDbType.VarChar, 50).Value = rowitem("IndexID")
+                        If DbConn.State = ConnectionState.Closed Then DbConn.Open()
+                        CMD.ExecuteNonQuery()
                     Next
-                    ds.AcceptChanges()
+                    DbConn.Close()
                 End If
             Catch ex As OleDbException
                 g_exceptionmessage = "ModGroup: " + ex.Message.ToString
@@ -2174,8 +2178,39 @@ Public Class AccessDBClass
         End SyncLock
     End Function
 
+    ''' <summary>
+    ''' Deletes the stored messages older than DayCnt days. IndexID is the time the message was
+    ''' made (MAILMESSAGE_DB.New), so it compares as text in time order.
+    ''' </summary>
     Public Function DelAlertMessageFromDate(ByRef DayCnt As Integer) As Integer
+        Dim CMD As OleDbCommand
+        Dim strd As String
+        strd = "DELETE from MailMessage WHERE IndexID < @INDEX "
 
+        If Not DbConn Is Nothing AndAlso DbConn.ConnectionString = "" Then
+            DbConn = Nothing
+        End If
+        If DbConn Is Nothing Then
+            CheckDataBase()
+        End If
+        SyncLock MutxLockIt
+            g_exceptionwarning = strd
+            Try
+                DbConn.Open()
+                CMD = New OleDbCommand(strd, DbConn)
+                CMD.Parameters.Add("@INDEX", OleDbType.VarChar, 50).Value = Now.AddDays(-DayCnt).Ticks.ToString("D19")
+                CMD.Connection = DbConn
+                CMD.CommandTimeout = 30
+                DelAlertMessageFromDate = CMD.ExecuteNonQuery()
+                DbConn.Close()
+            Catch ex As Exception
+                g_exceptionmessage = "DelAlertMessageFromDate(): " + ex.Message.ToString
+                If DbConn.State <> ConnectionState.Closed Then
+                    DbConn.Close()
+                End If
+                DelAlertMessageFromDate = -1
+            End Try
+        End SyncLock
     End Function
 
     Public Function DelMailMessage(ByVal index As String) As Integer

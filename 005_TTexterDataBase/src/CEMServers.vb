@@ -87,7 +87,7 @@ Public Class CEMServers
                         Serv_Item.Authenticate = CBool(attr.InnerText)
                     End If
 
-                    attr = node.Attributes.GetNamedItem("TYPE")
+                    attr = node.Attributes.GetNamedItem("Type")
                     If attr IsNot Nothing Then
                         Serv_Item.Type = CInt(attr.InnerText)
                     End If

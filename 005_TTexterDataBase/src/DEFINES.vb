@@ -2,7 +2,7 @@ Imports System
 Imports System.Collections.Generic
 Imports System.Drawing
 
-Module DEFINES
+Public Module DEFINES
 
     Public Const MAX_GROUP As Integer = 50
     Public Const MAX_USERS As Integer = 100
