@@ -153,9 +153,9 @@ Public Class DALBEREX_SMTP
                     End If
                     tracemsg("Authentication failed - closing the connection.")
                     myNetworkStream.Close()
-                    ' A failed handshake returns an empty string instead of throwing. The socket
-                    ' is already closed at this point.
-                    Return ""
+                    ' A failed handshake returns the error instead of throwing. The socket is
+                    ' already closed at this point.
+                    Return "TLS handshake failed: " & e.Message
                 End Try
                 ' With direct TLS the 220 greeting can only be read after the handshake.
                 response = GetSSLResponse()
@@ -225,7 +225,7 @@ Public Class DALBEREX_SMTP
                         End If
                         Console.WriteLine("Authentication failed - closing the connection.")
                         myNetworkStream.Close()
-                        Return ""
+                        Return "TLS handshake failed: " & e.Message
                     End Try
                     cmd = "AUTH PLAIN " & LineTerm       '12/11/07 auth plain
                     WriteSSL(cmd)
@@ -252,9 +252,9 @@ Public Class DALBEREX_SMTP
             End If
         Catch ex As Exception
             ' An SMTPException thrown above also ends here. The method then returns the last reply
-            ' read, or Nothing if no reply was read, so the caller must check the reply code
-            ' itself.
-            Dim Msg As String = ex.Message
+            ' read, or the error when no whole reply was read, so the caller must check the reply
+            ' code itself.
+            If response Is Nothing OrElse response.Length < 3 Then response = "Connection failed: " & ex.Message
         End Try
         Return response
     End Function
@@ -273,7 +273,7 @@ Public Class DALBEREX_SMTP
         Dim response As String
         Dim cmd As String
         cmd = "MAIL FROM:<" & From & ">" & LineTerm
-        If UseSSL Then
+        If myssl IsNot Nothing Then
             WriteSSL(cmd)
             response = GetSSLResponse()
         Else
@@ -284,7 +284,7 @@ Public Class DALBEREX_SMTP
             Throw New SMTPException(response)
         End If
         cmd = "RCPT TO: <" & ToAddr & ">" & LineTerm      '11/21/07 send recipient tp address
-        If UseSSL Then
+        If myssl IsNot Nothing Then
             WriteSSL(cmd)
             response = GetSSLResponse()
         Else
@@ -295,7 +295,7 @@ Public Class DALBEREX_SMTP
             Throw New SMTPException(response)
         End If
         cmd = "DATA" & LineTerm        '11/21/07 Ok to send DATA
-        If UseSSL Then
+        If myssl IsNot Nothing Then
             WriteSSL(cmd)
             response = GetSSLResponse()
         Else
@@ -308,7 +308,7 @@ Public Class DALBEREX_SMTP
         End If
         ' Body is sent exactly as given and nothing is appended. The caller's text must already
         ' end with the line holding a single dot.
-        If UseSSL Then
+        If myssl IsNot Nothing Then
             WriteSSL(Body)
             response = GetSSLResponse()
         Else
@@ -517,9 +517,13 @@ Public Class DALBEREX_SMTP
    ByVal sslErrors As SslPolicyErrors) _
    As Boolean
 
-        ' Any error rejects the certificate, including a name mismatch, a broken chain or a
-        ' missing certificate.
+        ' A certificate with errors (a name mismatch, a broken chain or a missing certificate) is
+        ' accepted only when the program's callback says so; with none, it is rejected.
         If sslErrors = SslPolicyErrors.None Then
+            Return True
+        End If
+        Dim decide As RemoteCertificateValidationCallback = System.Net.ServicePointManager.ServerCertificateValidationCallback
+        If decide IsNot Nothing AndAlso decide(sender, certificate, chain, sslErrors) Then
             Return True
         End If
         tracemsg(String.Format("Fatal Certificate error: {0}", sslErrors))

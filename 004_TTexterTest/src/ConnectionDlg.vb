@@ -279,7 +279,7 @@ Public Class ConnectionDlg
                     Application.DoEvents()
                     Try
 
-                        Dim Pop3_Mail As New POP3Client(Opt.POP3Server, Opt.POP3Port,
+                        Dim Pop3_Mail As New Pop3.Pop3MailClient(Opt.POP3Server, Opt.POP3Port,
                                           Opt.POP3Secure, Opt.POP3Username,
                                           Opt.POP3Password)
                         Try
