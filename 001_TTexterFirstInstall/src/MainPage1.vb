@@ -11,7 +11,7 @@ Public Class MainPage1
 
         ' Nothing means the list could not be loaded; only that case reports failure to the
         ' caller.
-        EM_Servers = CEMServers.load("EMSERVERS.XML")
+        EM_Servers = CEMServers.load(My.Application.Info.DirectoryPath & "\EMSERVERS.XML")
         If EM_Servers Is Nothing Then
             Return False
         End If

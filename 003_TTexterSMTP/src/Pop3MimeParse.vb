@@ -17,8 +17,8 @@ Namespace Global.Pop3
         Public Function ParseEmail(ByVal raw As String) As DalberexMailMessage
             If raw Is Nothing Then Return Nothing
             raw = raw.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
-            ' Text queued for SMTP ends with the line holding a single dot.
-            If raw.EndsWith(vbCrLf & "." & vbCrLf) Then raw = raw.Substring(0, raw.Length - 3)
+            ' Text queued for SMTP is dot-stuffed and ends with the line holding a single dot.
+            If raw.EndsWith(vbCrLf & "." & vbCrLf) Then raw = raw.Substring(0, raw.Length - 3).Replace(vbCrLf & "..", vbCrLf & ".")
             Return ParseEntity(raw, Nothing)
         End Function
 

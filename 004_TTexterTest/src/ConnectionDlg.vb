@@ -307,7 +307,7 @@ Public Class ConnectionDlg
                     Try
                         Lv6 = New ListViewItem( _
                                            String.Format("POP3 Receive Mail <{0}>", _
-                                                                            Opt.SMTPServer), 0)
+                                                                            Opt.POP3Server), 0)
                         Lv6.SubItems.Add("Completed")
                         ListView1.Items.Add(Lv6)
                         State += 1
@@ -330,9 +330,22 @@ Public Class ConnectionDlg
         Me.Cursor = Cursors.Default
     End Sub
 
+    ''' <summary>
+    ''' Sends a short message from the configured account through the connected client.
+    ''' </summary>
     Private Function SMTPSendEmailMsg(ByRef ToEmail As String, ByRef subj As String, _
                                       ByRef body_str As String) As Boolean
-        Return True
+        Dim msg As New DalberexMailMessage
+        msg.From = New EMAIL_ADDRESS(Opt.EmailAccount, Opt.EmailName)
+        msg.ToAddr.Add(New EMAIL_ADDRESS(ToEmail))
+        msg.Subject = subj
+        msg.Body = body_str
+        Try
+            Return Smtp_Mail.SMTPSend(Opt.EmailAccount, ToEmail, Smtp_Mail.BuildBody(msg)).StartsWith("250")
+        Catch ex As SMTPException
+            body_str = ex.Message
+            Return False
+        End Try
     End Function
 
 End Class
