@@ -31,8 +31,9 @@ Partial Public Class DispatchThread
     ''' The thread starts at once, and the queues are created inside Dispatch, so InMsgQueue and
     ''' OutMsgQue exist only after that thread has begun running.
     ''' </summary>
-    Public Sub New(ByRef dobj As AccessDBClass)
+    Public Sub New(ByRef dobj As AccessDBClass, ByVal form As Form1)
         m_DBobj = dobj
+        m_pForm = form
         m_Done = False
         m_Thread = New Thread(AddressOf Dispatch)
         m_Thread.Start()

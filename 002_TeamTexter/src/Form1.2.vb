@@ -20,7 +20,7 @@ Partial Public Class Form1
         ViewGroupModView(Cmd, us)
     End Sub
 
-    Private Sub SendToGroupView(ByRef Cmd As Integer, ByRef members As String)
+    Friend Sub SendToGroupView(ByRef Cmd As Integer, ByRef members As String)
         ' Only Cmd 69 opens a dialog; any other value does nothing.
         Select Case Cmd
             Case 69
@@ -103,7 +103,7 @@ Partial Public Class Form1
         Dim bModView As Boolean = False
         ' TreeView1.SelectedNode must be set here. bModView decides whether that node's text and
         ' Tag take the edited group after OK.
-        If TreeView1.SelectedNode.Text = Me.Name Then
+        If TreeView1.SelectedNode.Text = gp.Name Then
             bModView = True
         End If
 
@@ -143,15 +143,15 @@ Partial Public Class Form1
         DeleteItemFromMenu()
     End Sub
 
-    Private Sub SendRecv_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddMenuItem.Click 'Send/Rec Mail
+    Private Sub SendRecv_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SendRecvMenuItem.Click 'Send/Rec Mail
         MsgBox("Not Done", MsgBoxStyle.Information)
     End Sub
 
-    Private Sub EmailSendCmd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddMenuItem.Click 'Send/Rec Mail
+    Private Sub EmailSendCmd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EmailSendCmdMenuItem.Click 'Send/Rec Mail
         MsgBox("Not Done", MsgBoxStyle.Information)
     End Sub
 
-    Private Sub ClearMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddMenuItem.Click 'clear messages
+    Private Sub ClearMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) 'clear messages
         Dim cNode As TreeNode = TreeView1.SelectedNode
         ' Dispatches on the selected node's text; nodes other than these two are ignored.
         ' ViewInMessages is checked because it may not have been created yet.
@@ -553,7 +553,8 @@ Partial Public Class Form1
 
     Private Sub ImportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImportToolStripMenuItem.Click
         Dim myImport As ImportDataDlg = New ImportDataDlg
-        myImport.ShowDialog()
+        ' The member tree is filled again from the database after an import.
+        If myImport.ShowDialog() = DialogResult.OK Then OpenDatabase()
     End Sub
 
     Private Sub ExportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportToolStripMenuItem.Click

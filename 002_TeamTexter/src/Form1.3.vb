@@ -59,6 +59,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ExitToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem1.Click
+        Me.Close()
     End Sub
 
     Private Sub SysIcon_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SysIcon.DoubleClick
@@ -196,7 +197,7 @@ Partial Public Class Form1
             Case 4
                 writeStatusOutput(0, 0, "Starting Dispatch")
 
-                DispatchTh = New DispatchThread(DBObj)       'Start Dispatching Thread
+                DispatchTh = New DispatchThread(DBObj, Me)       'Start Dispatching Thread
                 ' Gives the dispatcher a reference to this form.
                 DispatchTh.m_pForm = CType(Me, Form1)
 
@@ -401,7 +402,6 @@ Partial Public Class Form1
 
         View_LogMessages.DispMsg(errorlevel, who, output)
     End Sub
-    Delegate Sub WriteToListBoxDelegate(ByVal errorlevel As DataBase.ALERT_LEVEL, ByVal who As DataBase.HDR_ID, ByVal output As String)
     ''' <summary>
     ''' Public wrappers for callers off the UI thread. Me.Invoke runs the private method on the
     ''' form's thread and blocks until it returns. The private methods touch controls directly, so
@@ -432,7 +432,6 @@ Partial Public Class Form1
                 End If
         End Select
     End Sub
-    Delegate Sub WriteToStatusDelegate(ByVal Parm1 As Integer, ByVal Parm2 As Integer, ByVal output As String)
     Public Sub WriteToStatus(ByVal Parm1 As Integer, ByVal Parm2 As Integer, ByVal output As String)
         Dim myDelegate As New WriteToStatusDelegate(AddressOf writeStatusOutput)
         Me.Invoke(myDelegate, Parm1, Parm2, output)
@@ -443,7 +442,6 @@ Partial Public Class Form1
         MSettings.hTreeUser.Nodes.Add(MakeUserTreeNode(us))
 
     End Sub
-    Delegate Sub AddTreeDelegate(ByVal member As DataBase.USER_INFO)
     Public Sub AddTreeMember(ByVal member As DataBase.USER_INFO)
         Dim myDelegate As New AddTreeDelegate(AddressOf AddTreeItem)
         Me.Invoke(myDelegate, member)
@@ -460,7 +458,6 @@ Partial Public Class Form1
         ViewInMessages.AddMailMessageToList(us)
 
     End Sub
-    Delegate Sub AddMessageListDelegate(ByVal mail As DataBase.MAILMESSAGE_DB)
     Public Sub AddMessageListMember(ByVal mail As DataBase.MAILMESSAGE_DB)
         Dim myDelegate As New AddMessageListDelegate(AddressOf AddMessageListItem)
         Me.Invoke(myDelegate, mail)

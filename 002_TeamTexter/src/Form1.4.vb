@@ -250,6 +250,7 @@ Partial Public Class Form1
             ' The dialog edits PrintPageSettings itself, so choices made here carry into any later
             ' printing that uses that object. Any error is shown in a message box rather than
             ' raised.
+            If PrintPageSettings Is Nothing Then PrintPageSettings = New PageSettings()
             SetupPage.PageSettings = PrintPageSettings
 
             SetupPage.ShowDialog()
@@ -294,10 +295,10 @@ Partial Public Class Form1
     'handles treeView1.BeforeLabelEdit
     Private Sub TreeView1_BeforeLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles TreeView1.BeforeLabelEdit
         ''stop rename of static entries
-        If e.Label = "Messages" Then
+        If e.Node.Text = "Messages" Then
             e.CancelEdit = True
         End If
-        If e.Label = "Status Log" Then
+        If e.Node.Text = "Status Log" Then
             e.CancelEdit = True
         End If
     End Sub
@@ -482,6 +483,8 @@ Partial Public Class Form1
                     ViewListOfGroups = New ListofGroupsView(MSettings.hTreeGroup)
                     ViewListOfGroups.Dock = DockStyle.Fill
                     ViewListOfGroups.Size = Panel2.Size
+                    AddHandler ViewListOfGroups.ModifyItem, AddressOf ModGroupProfile
+                    AddHandler ViewListOfGroups.DeleteItem, AddressOf DelGroupProfile
                     Panel2.Controls.Add(ViewListOfGroups)
                 End If
 
@@ -544,7 +547,7 @@ Partial Public Class Form1
                             ToolStripButton3.Enabled = True
                             ToolStripButton3.ToolTipText = "Delete " & MSettings.g_Options.GroupName
                             ToolStripButton4.Enabled = True
-                            ToolStripButton4.ToolTipText = "Print Group " & MSettings.g_Options.MemberName
+                            ToolStripButton4.ToolTipText = "Print Group " & MSettings.g_Options.GroupName
                             EditToolStripMenuItem.Enabled = True
 
                             AddToolStripMenuItem.Enabled = False
@@ -555,7 +558,7 @@ Partial Public Class Form1
                             DeleteToolStripMenuItem.Enabled = True
                             DeleteToolStripMenuItem.Text = "Delete " & MSettings.g_Options.GroupName
 
-                            CopyToolStripMenuItem.Text = "Copy " & MSettings.g_Options.MemberName
+                            CopyToolStripMenuItem.Text = "Copy " & MSettings.g_Options.GroupName
 
                             CopyToolStripMenuItem.Visible = True
 

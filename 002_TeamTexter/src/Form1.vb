@@ -74,6 +74,7 @@ Partial Public Class Form1
         g_Options = New TTexter.DataBase.MySettings 'Allocate our system parameters
         g_ConfigFileName = My.Application.Info.DirectoryPath & "\" & My.Application.Info.AssemblyName & ".Config"
         g_Options.load(g_ConfigFileName)
+        System.Net.ServicePointManager.ServerCertificateValidationCallback = AddressOf RemoteCertificateValidationCB
         If g_Options.MimAtStartup Then
             WindowState = FormWindowState.Minimized
         End If
@@ -118,18 +119,97 @@ Partial Public Class Form1
         Return False
     End Function
 
+    ''' <summary>
+    ''' Set to accept every server certificate with errors for this run.
+    ''' </summary>
+    Public g_AcceptInvalidCertificates As Boolean
+
+    ''' <summary>
+    ''' Opens the selected member's or group's dialog; the tree shows the stored result.
+    ''' </summary>
+    Private Sub ModifyItemFromMenu()
+        If DBObj Is Nothing OrElse TreeView1.SelectedNode Is Nothing OrElse TreeView1.SelectedNode.Parent Is Nothing Then Exit Sub
+        Select Case TreeView1.SelectedNode.Parent.Text
+            Case g_Options.MemberName
+                Dim us As USER_INFO = CType(TreeView1.SelectedNode.Tag, USER_INFO)
+                ViewGroupModView(1, us)
+                us = DBObj.GetUserFromIndex(us.InxID)
+                If us IsNot Nothing Then
+                    ModTreeItem(us)
+                    ViewMember.Display(us)
+                End If
+            Case g_Options.GroupName
+                ModGroupProfile(CType(TreeView1.SelectedNode.Tag, GROUP_INFO))
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' A member's node: its name in the DisplayFirstLast order, found by that name, Tag the member.
+    ''' </summary>
+    Private Function MakeUserTreeNode(ByVal us As USER_INFO) As TreeNode
+        Dim node As New TreeNode(us.Name.FullName(g_Options.DisplayFirstLast))
+        node.Name = node.Text
+        node.Tag = us
+        node.ImageIndex = 4
+        node.SelectedImageIndex = 4
+        Return node
+    End Function
+
+    Private Sub ModTreeItem(ByVal member As USER_INFO)
+        For Each node As TreeNode In hTreeUser.Nodes
+            If CType(node.Tag, USER_INFO).InxID = member.InxID Then
+                Dim changed As TreeNode = MakeUserTreeNode(member)
+                node.Text = changed.Text
+                node.Name = changed.Name
+                node.Tag = member
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A new label renames the member or group in the database, or the members or groups root
+    ''' (saved in the settings). An empty or cancelled edit changes nothing.
+    ''' </summary>
+    Private Sub TreeView1_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles TreeView1.AfterLabelEdit
+        If e.Label Is Nothing Then Exit Sub
+        If e.Label.Trim = "" Then
+            e.CancelEdit = True
+            Exit Sub
+        End If
+        If e.Node Is hTreeUser Then
+            g_Options.MemberName = e.Label.Trim
+            g_Options.save(g_ConfigFileName)
+        ElseIf e.Node Is hTreeGroup Then
+            g_Options.GroupName = e.Label.Trim
+            g_Options.save(g_ConfigFileName)
+        ElseIf e.Node.Parent Is hTreeUser Then
+            Dim us As USER_INFO = CType(e.Node.Tag, USER_INFO)
+            us.Name.SetName(e.Label)
+            DBObj.ModUser(us)
+            e.Node.Name = e.Label
+        ElseIf e.Node.Parent Is hTreeGroup Then
+            Dim gp As GROUP_INFO = CType(e.Node.Tag, GROUP_INFO)
+            gp.Name = e.Label.Trim
+            DBObj.ModGroup(gp)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' With IconInTaskBar, a minimized window goes to the tray icon.
+    ''' </summary>
+    Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+        If WindowState = FormWindowState.Minimized AndAlso g_Options IsNot Nothing AndAlso g_Options.IconInTaskBar Then
+            Hide()
+            WindowState = FormWindowState.Normal
+            SysIcon.Visible = True
+        End If
+    End Sub
+
     Private Sub OpenDatabase()
         If DBObj IsNot Nothing Then
             Dim DbName As String = g_Options.DatabaseName
             Dim Result As Integer
-            Dim FullPath As String
-            Dim Parts() As String
-            Parts = DbName.Split("\"c)
-            If Parts.Length > 1 Then
-                FullPath = g_Options.DatabaseName
-            Else
-                FullPath = My.Application.Info.DirectoryPath & "\" & g_Options.DatabaseName
-            End If
+            Dim FullPath As String = DatabasePath(g_Options)
             Result = DBObj.SetDataBaseName(FullPath)
             If Result = -1 Then
                 MsgBox("Error Loading Database " & FullPath, MsgBoxStyle.Critical)

@@ -54,6 +54,24 @@ Public Class GroupAddUsers
 
     End Sub
 
+    ''' <summary>
+    ''' The members not in the group on the left, its members on the right, each under the name
+    ''' that GetUser finds again.
+    ''' </summary>
+    Private Sub FillUserList()
+        UsersTbl = db.GetAllUsers()
+        If UsersTbl Is Nothing Then Exit Sub
+        For Each user As TTexter.DataBase.USER_INFO In UsersTbl
+            Dim item As New ListViewItem(user.Name.FullName(g_Options.DisplayFirstLast))
+            item.Tag = user
+            If Status <> TTexter.DataBase.MOD_LEVEL.ADD_DATA AndAlso user.Groups(gGroup.Index) = 1 Then
+                UsersList.Items.Add(item)
+            Else
+                GroupsList.Items.Add(item)
+            End If
+        Next
+    End Sub
+
     Public Function GetGroup() As TTexter.DataBase.GROUP_INFO
         Return gGroup
     End Function
@@ -151,8 +169,9 @@ Public Class GroupAddUsers
         End If
 
         gGroup.Description = TextBox2.Text
-        If Status = TTexter.DataBase.MOD_LEVEL.ADD_DATA Then
-            ' Only a new group gets a slot. A modified group keeps its stored index.
+        If Status <> TTexter.DataBase.MOD_LEVEL.MOD_DATA Then
+            ' Only a new group (added or pasted) gets a slot. A modified group keeps its stored
+            ' index.
             gGroup.Index = FindAvailableGroupIndex()
             db.AddGroup(gGroup)
         Else

@@ -178,7 +178,17 @@ Partial Public Class ListofMembersView
         End If
     End Sub
 
-    Private Sub DeleteToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    ''' <summary>
+    ''' One row for the member: its name, its description, Tag the member.
+    ''' </summary>
+    Public Sub AddUserToList(ByVal us As USER_INFO)
+        Dim item As New ListViewItem(us.Name.FullName(g_Options.DisplayFirstLast), 0)
+        item.SubItems.Add(us.Description)
+        item.Tag = us
+        ListView1.Items.Add(item)
+    End Sub
+
+    Private Sub DeleteToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteToolStripMenuItem.Click
         Dim n As ListViewItem
         For Each n In ListView1.SelectedItems
             'Lets delete this member

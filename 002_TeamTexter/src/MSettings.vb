@@ -18,6 +18,15 @@ Module MSettings
     Public hTreeGroup As TreeNode ' Handle to the group TreeView
     Public hContactTree As TreeNode 'Handle to the contact TreeView
 
+    ''' <summary>
+    ''' The database file: DatabaseName as it is when it is a path, else in the program folder.
+    ''' </summary>
+    Public Function DatabasePath(ByVal settings As MySettings) As String
+        Dim DbName As String = settings.DatabaseName
+        If DbName.Contains("\") OrElse IO.Path.IsPathRooted(DbName) Then Return DbName
+        Return My.Application.Info.DirectoryPath & "\" & DbName
+    End Function
+
     '========== Popup Message Windows ===========
     Public Sub PopupMessage(ByRef User As String, ByRef Subject As String, ByRef Body As String)
 

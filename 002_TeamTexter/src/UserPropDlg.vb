@@ -42,6 +42,152 @@ Public Class UserPropDlg
 
 #End Region
 
+    ''' <summary>
+    ''' Opens the member stored under name.
+    ''' </summary>
+    Public Sub New(ByRef dbaseptr As AccessDBClass, ByVal name As String)
+        Me.New(dbaseptr)
+        gUser = db.GetUser(name)
+    End Sub
+
+    ''' <summary>
+    ''' Opens a copy of user, to be saved as a new member.
+    ''' </summary>
+    Public Sub New(ByRef dbaseptr As AccessDBClass, ByVal user As USER_INFO, ByVal level As MOD_LEVEL)
+        Me.New(dbaseptr)
+        gUser = user
+        gUser.InxID = ""
+        Status = level
+    End Sub
+
+    ''' <summary>
+    ''' The uType a new person is stored with: "1", a member.
+    ''' </summary>
+    Protected Overridable Function NewUserType() As String
+        Return "1"
+    End Function
+
+    ''' <summary>
+    ''' Indexes of the people in the contact boxes, in the boxes' order; the first choice is none.
+    ''' </summary>
+    Private ContactIDs As New List(Of String)
+
+    ''' <summary>
+    ''' Fills both emergency-contact boxes with the other people stored and selects contact1 and
+    ''' contact2 (their IndexID).
+    ''' </summary>
+    Public Sub FillContactBox(ByVal contact1 As String, ByVal contact2 As String)
+        Contact1Box.Items.Clear()
+        Contact2Box.Items.Clear()
+        ContactIDs.Clear()
+        Contact1Box.Items.Add("")
+        Contact2Box.Items.Add("")
+        ContactIDs.Add("")
+        Dim people As USER_INFO() = db.GetAllUsers()
+        If people IsNot Nothing Then
+            For Each person As USER_INFO In people
+                If person.InxID <> gUser.InxID Then
+                    Contact1Box.Items.Add(person.Name.FullName(True))
+                    Contact2Box.Items.Add(person.Name.FullName(True))
+                    ContactIDs.Add(person.InxID)
+                End If
+            Next
+        End If
+        Contact1Box.SelectedIndex = Math.Max(0, ContactIDs.IndexOf(contact1))
+        Contact2Box.SelectedIndex = Math.Max(0, ContactIDs.IndexOf(contact2))
+    End Sub
+
+    Private Function ContactID(ByVal box As ComboBox) As String
+        If box.SelectedIndex < 0 Then Return ""
+        Return ContactIDs(box.SelectedIndex)
+    End Function
+
+    ''' <summary>
+    ''' Both contact buttons: adds the contact, or modifies the one chosen in the button's box.
+    ''' </summary>
+    Private Sub AddContact2Btn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim box As ComboBox = Contact2Box
+        If sender Is AddContact1Btn Then box = Contact1Box
+        Dim dlg As ContactPropertyDlg
+        If ContactID(box) = "" Then
+            dlg = New ContactPropertyDlg(db)
+        Else
+            dlg = New ContactPropertyDlg(db, db.GetUserFromIndex(ContactID(box)).Name.FullName(False))
+        End If
+        If dlg.ShowDialog() = DialogResult.OK Then
+            Dim contact1 As String = ContactID(Contact1Box)
+            Dim contact2 As String = ContactID(Contact2Box)
+            If box Is Contact1Box Then contact1 = dlg.GetUser().InxID Else contact2 = dlg.GetUser().InxID
+            FillContactBox(contact1, contact2)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Checks the boxes, copies them into the person and stores it: AddUser for a new person,
+    ''' ModUser otherwise. False, with a message, keeps the dialog open.
+    ''' </summary>
+    Private Function SaveUserInfo() As Boolean
+        Dim email, cell, phone As String
+        Try
+            If TextBox1.Text.Trim = "" OrElse TextBox6.Text.Trim = "" Then
+                Throw New System.Exception("First and last name are required fields")
+            End If
+            phone = ValidatePhoneNumber(Home_Phone_Number)
+            cell = ValidatePhoneNumber(Cell_Phone_Number)
+            If CheckBox2.Checked Then
+                cell = ValidateTextAddress(cell)
+                email = TextBox2.Text.Trim
+                If email <> "" Then email = ValidateEmailAddress(TextBox2)
+            Else
+                email = ValidateEmailAddress(TextBox2)
+            End If
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+            Return False
+        End Try
+
+        gUser.Name.FirstName = TextBox1.Text.Trim
+        gUser.Name.MiddleName = TextBox9.Text.Trim
+        gUser.Name.LastName = TextBox6.Text.Trim
+        gUser.Name.Sufix = TextBox11.Text.Trim
+        gUser.NickName = TextBox12.Text
+        gUser.PlayerNumber = TextBox13.Text
+        gUser.Address1 = TextBox5.Text
+        gUser.Address2 = TextBox3.Text
+        gUser.City = TextBox4.Text
+        gUser.State = ComboBox2.Text
+        gUser.Zip = TextBox8.Text
+        gUser.PhoneNumber = phone
+        gUser.CellPhoneNumber = cell
+        gUser.Description = TextBox7.Text
+        gUser.Email_Address = email
+        gUser.Gender = ComboBox3.SelectedIndex
+        gUser.Birthday = TextBox10.Text
+        gUser.RegistrationID = TextBox14.Text
+        gUser.Contact1ID = ContactID(Contact1Box)
+        gUser.Contact2ID = ContactID(Contact2Box)
+        gUser.Contact3Name = TextBox15.Text
+        gUser.Contact3Phone = TextBox16.Text
+        gUser.Text_Send = CheckBox2.Checked
+        gUser.CellProvider = ""
+        If TextBoxAddress.SelectedIndex > 0 Then gUser.CellProvider = TextBoxAddress.Text
+        gUser.PhotoImage = PictureBox1.Image
+        gUser.Groups = GetUserGroup()
+
+        Dim result As Integer
+        If gUser.InxID = "" Then
+            gUser.uType = NewUserType()
+            result = db.AddUser(gUser)
+        Else
+            result = db.ModUser(gUser)
+        End If
+        If result < 1 Then
+            MsgBox("The member could not be stored: " & db.GetErrorMsg(), MsgBoxStyle.Critical)
+            Return False
+        End If
+        Return True
+    End Function
+
     Public Function GetUser() As USER_INFO
         Return gUser
     End Function

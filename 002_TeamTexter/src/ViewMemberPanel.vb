@@ -75,6 +75,28 @@ Public Class ViewMemberPanel
         If user IsNot Nothing Then Me.Display(user)
         InLinkLabel = False
     End Sub
+    Public Sub Display(ByVal user As TTexter.DataBase.USER_INFO)
+        L_Name.Text = user.Name.FullName(True)
+        L_Address.Text = user.Address1
+        L_Address2.Text = user.Address2
+        L_City.Text = user.City
+        L_State.Text = user.State
+        L_Zip.Text = user.Zip
+        L_Phone.Text = user.PhoneNumber
+        L_Cell.Text = user.CellPhoneNumber
+        L_Email.Text = user.Email_Address
+        L_Description.Text = user.Description
+        PictureBox1.Image = user.PhotoImage
+        DispGroupList(user.Groups)
+    End Sub
+
+    ''' <summary>
+    ''' Starts a message to the member shown.
+    ''' </summary>
+    Private Sub L_Email_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
+        m_pForm.SendToGroupView(69, L_Name.Text)
+    End Sub
+
     Public Sub DispGroupList(ByRef M_Groups() As Byte)
         ' The list is cleared first so repeated calls don't duplicate rows.
         L_Groups.Items.Clear()

@@ -353,7 +353,7 @@ Public Class DALBEREX_SMTP
     ''' takes it, dot-stuffed and ending with the line holding a single dot.
     ''' </summary>
     ''' <remarks> Initial Creation 11/3/07</remarks>
-    Public Function BuildBody(ByVal dalberex As TTexter.DataBase.DalberexMailMessage) As String
+    Public Shared Function BuildBody(ByVal dalberex As TTexter.DataBase.DalberexMailMessage) As String
         Dim body As String
 
         body = String.Format("From: """"{0}"""" <{1}>", dalberex.From.DisplayName, dalberex.From.Address) & vbCrLf
@@ -375,7 +375,7 @@ Public Class DALBEREX_SMTP
         ' The empty line ends the headers, and dalbeRex.Body follows as the message text.
         body &= "Content-Transfer-Encoding: 8bit" & vbCrLf & vbCrLf
         body &= dalberex.Body
-        Return body.Replace(vbCrLf & ".", vbCrLf & "..") & bodyend
+        Return body.Replace(vbCrLf & ".", vbCrLf & "..") & vbCrLf & "." & vbCrLf
     End Function
     Function MD5Encrypt(ByVal sInput As String) As String
         Dim bHash As Byte()

@@ -341,7 +341,7 @@ Public Class ConnectionDlg
         msg.Subject = subj
         msg.Body = body_str
         Try
-            Return Smtp_Mail.SMTPSend(Opt.EmailAccount, ToEmail, Smtp_Mail.BuildBody(msg)).StartsWith("250")
+            Return Smtp_Mail.SMTPSend(Opt.EmailAccount, ToEmail, DALBEREX_SMTP.BuildBody(msg)).StartsWith("250")
         Catch ex As SMTPException
             body_str = ex.Message
             Return False

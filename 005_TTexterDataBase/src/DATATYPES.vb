@@ -64,19 +64,20 @@ Public Enum ALERT_LEVEL
 End Enum
 
 ''' <summary>
-''' Who sent a message or a log line; the same numbers as GlobalVars.Who and EMAIL_PT_ID.
+''' Who sent a message or a log line; the same numbers as GlobalVars.Who. A send request
+''' addressed to SMTP or SMTPRESPONSE is the dispatcher's to compose (EMAIL_PT_ID.kDispatch).
 ''' </summary>
 Public Enum HDR_ID
     TAG = -4
     NONE = -1
     POP3 = 1
     SMTP = 2
-    SMTPRESPONSE = 3
+    SMTPRESPONSE = 2
 End Enum
 Public Enum EMAIL_PT_ID
     kPop3Class = HDR_ID.POP3
-    kSmptClass = HDR_ID.SMTP
-    kDispatch = HDR_ID.SMTPRESPONSE
+    kDispatch = HDR_ID.SMTP
+    kSmptClass = 3
 End Enum
 
 Public Enum HDR_TYPE
@@ -334,7 +335,6 @@ Namespace Global.TTexter
             System = DataBase.HDR_ID.NONE
             POP3 = DataBase.HDR_ID.POP3
             SMTP = DataBase.HDR_ID.SMTP
-            SMTPResponse = DataBase.HDR_ID.SMTPRESPONSE
         End Enum
         Public Const USER_AND_LOG As Integer = DataBase.ALERT_LEVEL.OFF
         Public Const LOG_ONLY As Integer = DataBase.ALERT_LEVEL.INFO
