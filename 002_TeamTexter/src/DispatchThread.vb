@@ -107,6 +107,9 @@ Partial Public Class DispatchThread
         SmtpThread = New SMTPThreadClass(m_DBobj, m_Set)
         SmtpThread.m_pForm = m_pForm
 
+        HouseThread = New HouseCleaningThreadClass(m_DBobj)
+        HouseThread.m_pForm = m_pForm
+
         Status = EMAILTH_STATUS.Running
 
         cnt2 = 1
@@ -160,6 +163,7 @@ Partial Public Class DispatchThread
             If m_Done Then
                 Pop3Thread.StopIt()
                 SmtpThread.StopIt()
+                HouseThread.StopIt()
             End If
 
         Catch ex As Exception
@@ -167,6 +171,7 @@ Partial Public Class DispatchThread
             Status = EMAILTH_STATUS.Error
             Pop3Thread.StopIt()
             SmtpThread.StopIt()
+            HouseThread.StopIt()
         Finally
         End Try
 

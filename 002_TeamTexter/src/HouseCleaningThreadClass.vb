@@ -87,8 +87,10 @@ Public Class HouseCleaningThreadClass
                 ' (for example 10:59 to 11:00) rather than 60 minutes after start.
                 If Not LastHr = Now.Hour Then
                     If (g_Options.DatabaseInCleanupDays > 0) Then
+                        DBObj.DelAlertMessageFromDate(g_Options.DatabaseInCleanupDays)
                     End If
                     If (g_Options.DatabaseOutCleanupDays > 0) Then
+                        DBObj.DelAlertMessageFromDate(g_Options.DatabaseOutCleanupDays)
                     End If
                     LastHr = Now.Hour
                 End If

@@ -360,6 +360,7 @@ Public Class InMessageView
                 End If
             End If
 
+            If msgstr Is Nothing Then msgstr = ""
             ' Content is cut to 128 characters before CRLF pairs become spaces. A 300-character
             ' body shows its first 128 characters, and a lone CR or LF stays as it is.
             If msgstr.Length > 128 Then
@@ -370,7 +371,7 @@ Public Class InMessageView
             item.SubItems.Add(CStr(mel.DeliveryDate))
             ' The popup fires only for processed mail while the main form is minimized and no wait
             ' cursor is showing. m_pForm is used here without the check WriteToStatus makes.
-            If Me.Cursor = Cursors.Default AndAlso m_pForm.WindowState = FormWindowState.Minimized AndAlso mail.Stat = EMAIL_STATUS.PROCESSED Then
+            If Me.Cursor = Cursors.Default AndAlso m_pForm.WindowState = FormWindowState.Minimized AndAlso mail.Stat = EMAIL_STATUS.PROCESSED AndAlso mel.From IsNot Nothing Then
                 Dim tmps As String = CType(mel.From, Net.Mail.MailAddress).DisplayName()
                 PopupMessage(tmps, msgstr, sub2)
             End If
@@ -415,6 +416,7 @@ Public Class InMessageView
                 ' The message is read again from the database because the tag no longer holds the
                 ' raw mail.
                 mail = DBObj.GetMailMessage(dbitem.IndexID)
+                If mail Is Nothing Then Exit Sub
                 If mail.Stat = 0 Then
                     mail.Stat = EMAIL_STATUS.SMTP_QUEUE
                     DBObj.UpdateMailMessage(mail)

@@ -103,12 +103,7 @@ Public Class InMsgPanelDisplayMsg
                         msg.Size = Panel3.Size
                         msg.Dock = DockStyle.Fill
                         Panel3.Controls.Add(msg)
-                        Dim strTemp() As String = (M.Body.ToString.Split(ControlChars.Cr))
-
-                        If strTemp(0).StartsWith("..") = True Then
-                            msg.Text = Mid(strTemp(0), 2, strTemp(0).Length - 1)
-                        Else : msg.Text = strTemp(0)
-                        End If
+                        msg.Text = M.Body.ToString
                         Exit For
                     End If
                 Next
@@ -233,6 +228,7 @@ Public Class InMsgPanelDisplayMsg
                 Panel3.Controls.Add(msg)
                 msg.DocumentText = M.Body.ToString
                 blnOK = True
+                Exit For
             End If
         Next
 
@@ -249,6 +245,7 @@ Public Class InMsgPanelDisplayMsg
                     Panel3.Controls.Add(msg)
                     msg.Text = M.Body.ToString
                     blnOK = True
+                    Exit For
                 End If
             Next
 

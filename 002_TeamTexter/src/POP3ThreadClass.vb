@@ -31,6 +31,7 @@ Public Class POP3ThreadClass
         SYSMESSAGE = -7
         SENDHELP = -8
         UPDATEPIC = -9
+        UNKNOWN = -10
     End Enum
 #End Region
 
@@ -54,7 +55,7 @@ Public Class POP3ThreadClass
     End Sub
     Private Sub WriteToLog(ByVal [err] As DataBase.ALERT_LEVEL, ByVal str As String)
         If m_pForm IsNot Nothing Then
-            m_pForm.WriteToListBox(Nothing, DataBase.HDR_ID.POP3, str)
+            m_pForm.WriteToListBox([err], DataBase.HDR_ID.POP3, str)
         End If
     End Sub
     Private Sub WriteToStatusBar(ByVal Cmd As Integer, ByVal percent As Integer, ByVal str As String)
@@ -161,10 +162,10 @@ Public Class POP3ThreadClass
                             End If
                         End If
                     End If
-                    inuse = False
                 Catch ex As Exception
                     WriteToLog(DataBase.ALERT_LEVEL.OFF, "Pop3 Thread Exception Trapped Error") ' error alert 
                 End Try
+                inuse = False
             End While
         Catch myError As Exception
             WriteToLog(DataBase.ALERT_LEVEL.OFF, "Pop3 Thread Exception Trapped Error") ' error alert 
@@ -346,6 +347,8 @@ Public Class POP3ThreadClass
                             cmd = TTCOMANDS.UPDATEPIC
                         ElseIf (bd(0).ToLower.StartsWith(".msg")) Then
                             cmd = TTCOMANDS.SYSMESSAGE
+                        ElseIf (bd(0).StartsWith(".")) Then
+                            cmd = TTCOMANDS.UNKNOWN
                         End If
                         If (cmd <> TTCOMANDS.INVALID AndAlso bd(0).Length - ind > 0) Then
                             ParmData = Trim(Mid(bd(0), ind + 1, bd(0).Length - ind))
@@ -550,12 +553,12 @@ Public Class POP3ThreadClass
                             ReplyMessage(msg)
                         Case Else
                             WriteToEmailAddress(parseEmail.From, "Invalid", "Command")
-                            prt = String.Format("Received Invalid Command, From <{1}>", regUser.Name.FullName(True))
+                            prt = String.Format("Received Invalid Command, From <{0}>", parseEmail.From.Address)
                     End Select
-                    mailmsg.Stat = DataBase.EMAIL_STATUS.NEW_MSG
                 Else
                     prt = ""
                 End If
+                mailmsg.Stat = DataBase.EMAIL_STATUS.NEW_MSG
             Else
                 prt = String.Format("Received Invalid Body <{0}>{1}", parseEmail.From.DisplayName, parseEmail.From.Address)
             End If
@@ -1009,7 +1012,7 @@ DoDamage:
                             prt = String.Format("Processing Test Message")
                         Case Else
                             WriteToEmailAddress(parseEmail.From, "Invalid", "Command")
-                            prt = String.Format("Received Invalid Command, From <{1}>", regUser.Name.FullName(True))
+                            prt = String.Format("Received Invalid Command, From <{0}>", parseEmail.From.Address)
                     End Select
                     mailmsg.Stat = DataBase.EMAIL_STATUS.NEW_MSG
                 Else

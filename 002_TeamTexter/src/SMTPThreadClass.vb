@@ -144,6 +144,7 @@ Public Class SMTPThreadClass
                                 ' later poll.
                                 If (Not Smtp_Mail Is Nothing) Then
                                     For Each mail In MailList
+                                        If Smtp_Mail Is Nothing Then Exit For
                                         WriteToStatus(0, 0, String.Format("SMTP Sending Message {0} of {1}", cnt, MailList.Length))
                                         Me.SendEmailMsg(mail)
                                         cnt = cnt + 1
@@ -194,7 +195,18 @@ Public Class SMTPThreadClass
             Email = Parser.ParseEmail(mail.RawEmail)
             ' The envelope uses only the From address and the first To address. The raw text is
             ' sent unchanged.
-            rawmail = Smtp_Mail.SMTPSend(Email.From.Address, Email.ToAddr(0).Address, mail.RawEmail)
+            Try
+                rawmail = Smtp_Mail.SMTPSend(Email.From.Address, Email.ToAddr(0).Address, mail.RawEmail)
+            Catch ex As TTexter.SMTP.SMTPException
+                ' A refused message counts as a failed try. The session is ended, and the next
+                ' poll starts a new one for the messages still to send.
+                rawmail = ex.Message
+                Try
+                    Smtp_Mail.SMTPCLose()
+                Catch
+                End Try
+                Smtp_Mail = Nothing
+            End Try
             If (rawmail.Substring(0, 3) <> "250") Then
                 ErrorMsg = String.Format("Error {1} occurred when sending mail [{0}] ", Email.Subject, rawmail)
                 mail.RetryCnt = mail.RetryCnt + 1
