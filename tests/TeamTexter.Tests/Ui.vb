@@ -26,18 +26,17 @@ Public Module Ui
     End Function
 
     ''' <summary>
-    ''' Answers every message box that opens while action runs, and returns their texts.
+    ''' Runs action; every other window that opens meanwhile is handed once to answer.
     ''' </summary>
-    Public Function MessageBoxesDuring(action As Action) As List(Of String)
-        Dim texts As New List(Of String)
+    Public Sub AnswerDialogs(action As Action, answer As Action(Of Form))
+        Dim seen As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick,
             Sub()
                 For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                    Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                    If text IsNot Nothing Then
-                        texts.Add(CStr(text.GetValue(f)))
-                        f.Close()
+                    If Not seen.Contains(f) AndAlso f.Visible Then
+                        seen.Add(f)
+                        answer(f)
                     End If
                 Next
             End Sub
@@ -47,6 +46,44 @@ Public Module Ui
         Finally
             timer.Stop()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The text of a message box, or Nothing for another window.
+    ''' </summary>
+    Public Function MessageText(f As Form) As String
+        Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        If text Is Nothing Then Return Nothing
+        Return CStr(text.GetValue(f))
+    End Function
+
+    ''' <summary>
+    ''' Answers every message box that opens while action runs with its first button (OK or Yes),
+    ''' and returns their texts.
+    ''' </summary>
+    Public Function MessageBoxesDuring(action As Action) As List(Of String)
+        Dim texts As New List(Of String)
+        AnswerDialogs(action,
+            Sub(f)
+                If MessageText(f) IsNot Nothing Then
+                    texts.Add(MessageText(f))
+                    f.Controls.OfType(Of Button)().First().PerformClick()
+                End If
+            End Sub)
         Return texts
     End Function
+
+    ''' <summary>
+    ''' A private member of obj: a field's value, or the result of calling a method with args.
+    ''' </summary>
+    Public Function Priv(obj As Object, name As String, ParamArray args() As Object) As Object
+        Const flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+        Dim field As Reflection.FieldInfo = obj.GetType().GetField(name, flags)
+        If field IsNot Nothing Then Return field.GetValue(obj)
+        Return obj.GetType().GetMethod(name, flags).Invoke(obj, args)
+    End Function
+
+    Public Sub SetPriv(obj As Object, name As String, value As Object)
+        obj.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(obj, value)
+    End Sub
 End Module

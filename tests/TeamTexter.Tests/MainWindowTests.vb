@@ -1,0 +1,65 @@
+Imports System.Windows.Forms
+Imports TeamTexter
+
+<Collection("MainWindow"), Trait("Part", "MainWindow")>
+Public Class MainWindowTests
+    Private ReadOnly w As MainWindow
+
+    Public Sub New(window As MainWindow)
+        w = window
+    End Sub
+
+    <Fact>
+    Public Sub StartUpReachesTheMainWindowWithTheDatabaseOpen()
+        Assert.Equal(1, w.FirstRunDialogs)
+        Assert.Equal(New String() {"Messages", "Name", "Groups", "Status Log"},
+                     w.Run(Function() w.Form.TreeView1.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()))
+        Assert.True(w.Db.DB_OK)
+        Dim saved As New TTexter.DataBase.MySettings
+        saved.load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "xunit.console.Config"))
+        Assert.False(saved.FirstTimeInit)
+        Assert.Equal("club@example.org", saved.EmailAccount)
+    End Sub
+
+    <Fact>
+    Public Sub EachRootShowsItsView()
+        For Each root As String In New String() {"Messages", "Name", "Groups", "Status Log"}
+            w.SelectNode(root)
+            Dim shown As String = w.Run(Function() w.Form.Panel2.Controls(0).GetType().Name)
+            Select Case root
+                Case "Messages" : Assert.Equal("InMessageView", shown)
+                Case "Name" : Assert.Equal("ListofMembersView", shown)
+                Case "Groups" : Assert.Equal("ListofGroupsView", shown)
+                Case Else : Assert.Equal("StatusMessagesView", shown)
+            End Select
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ViewMenuTogglesBarsAndListModes()
+        w.Run(Sub()
+                  w.Form.ToolBarToolStripMenuItem.PerformClick()
+                  w.Form.StatusBarToolStripMenuItem.PerformClick()
+              End Sub)
+        Assert.False(w.Run(Function() w.Form.ToolStrip1.Visible OrElse w.Form.StatusStrip1.Visible))
+        w.Run(Sub()
+                  w.Form.ToolBarToolStripMenuItem.PerformClick()
+                  w.Form.StatusBarToolStripMenuItem.PerformClick()
+              End Sub)
+        Assert.True(w.Run(Function() w.Form.ToolStrip1.Visible AndAlso w.Form.StatusStrip1.Visible))
+        w.SelectNode("Name")
+        w.Run(Sub() w.Form.ListToolStripMenuItem.PerformClick())
+        Assert.Equal(View.List, w.Run(Function() w.Form.ViewListOfMembers.ListView1.View))
+    End Sub
+
+    <Fact>
+    Public Sub TheLicenceIsRefusedAtTheStart()
+        Dim text As String = w.Run(Function()
+                                       Using splash As New SplashIt
+                                           splash.Show()
+                                           Return splash.OkBtn.Text
+                                       End Using
+                                   End Function)
+        Assert.Equal("Activate", text)
+    End Sub
+End Class
