@@ -101,7 +101,8 @@ End Class
 
 ''' <summary>
 ''' SMTP: 220, EHLO offering STARTTLS and AUTH PLAIN, STARTTLS, AUTH PLAIN, MAIL, RCPT, DATA, QUIT.
-''' Received holds each message's DATA text as sent, its dot line included.
+''' Received holds each message's DATA text as sent, its dot line included, and Recipients its
+''' recipient.
 ''' </summary>
 Public Class SmtpTestServer
     Inherits TestServer
@@ -116,6 +117,7 @@ Public Class SmtpTestServer
     End Sub
 
     Protected Overrides Sub Session()
+        Dim recipient As String = Nothing
         Reply("220 test ESMTP")
         Do
             Dim line As String = ReadLine()
@@ -137,7 +139,7 @@ Public Class SmtpTestServer
                     If RefuseRecipients Then
                         Reply("550 5.1.1 Recipient address rejected")
                     Else
-                        Recipients.Add(line.Substring(line.IndexOf("<"c) + 1).TrimEnd(">"c))
+                        recipient = line.Substring(line.IndexOf("<"c) + 1).TrimEnd(">"c)
                         Reply("250 2.1.5 Ok")
                     End If
                 Case "DATA"
@@ -149,6 +151,7 @@ Public Class SmtpTestServer
                         If dataLine = "." Then Exit Do
                     Loop
                     SyncLock Received
+                        Recipients.Add(recipient)
                         Received.Add(text.ToString())
                     End SyncLock
                     Reply("250 2.0.0 Ok: queued as 1")

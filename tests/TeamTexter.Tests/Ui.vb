@@ -74,12 +74,15 @@ Public Module Ui
     End Function
 
     ''' <summary>
-    ''' A private member of obj: a field's value, or the result of calling a method with args.
+    ''' A private member of obj: a field's or property's value, or the result of calling a method
+    ''' with args.
     ''' </summary>
     Public Function Priv(obj As Object, name As String, ParamArray args() As Object) As Object
         Const flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
         Dim field As Reflection.FieldInfo = obj.GetType().GetField(name, flags)
         If field IsNot Nothing Then Return field.GetValue(obj)
+        Dim prop As Reflection.PropertyInfo = obj.GetType().GetProperty(name, flags)
+        If prop IsNot Nothing Then Return prop.GetValue(obj, Nothing)
         Return obj.GetType().GetMethod(name, flags).Invoke(obj, args)
     End Function
 
