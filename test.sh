@@ -10,9 +10,12 @@ cp "$packages"/xunit.runner.console/2.9.3/tools/net48/* "$bin"/
 export MONO_IOMAP=all
 status=0
 # The main-window tests run in a process of their own: the program's start allows one start in a process.
-for part in "-notrait Part=MainWindow" "-trait Part=MainWindow"; do
-    xvfb-run -a -s "-screen 0 1280x1024x24" mono "$bin"/xunit.console.exe "$bin"/TeamTexter.Tests.dll -parallel none -noappdomain $part | tee -a test-output.txt || status=$?
-done
+xvfb-run -a -s "-screen 0 1280x1024x24" bash -c '
+    status=0
+    for part in "-notrait Part=MainWindow" "-trait Part=MainWindow"; do
+        mono "$0"/xunit.console.exe "$0"/TeamTexter.Tests.dll -parallel none -noappdomain $part || status=$?
+    done
+    exit $status' "$bin" | tee test-output.txt || status=$?
 # The plain closing line: passed and failed counts from the runner's summary.
 sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p' test-output.txt |
     awk '{ t += $1; e += $2; f += $3; s += $4 } END { print t - e - f - s " passed, " e + f " failed, " s " skipped" }'

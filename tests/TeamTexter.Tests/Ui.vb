@@ -78,12 +78,30 @@ Public Module Ui
     ''' with args.
     ''' </summary>
     Public Function Priv(obj As Object, name As String, ParamArray args() As Object) As Object
-        Const flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
-        Dim field As Reflection.FieldInfo = obj.GetType().GetField(name, flags)
-        If field IsNot Nothing Then Return field.GetValue(obj)
-        Dim prop As Reflection.PropertyInfo = obj.GetType().GetProperty(name, flags)
-        If prop IsNot Nothing Then Return prop.GetValue(obj, Nothing)
-        Return obj.GetType().GetMethod(name, flags).Invoke(obj, args)
+        Const flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly
+        Dim t As Type = obj.GetType()
+        While t IsNot Nothing
+            Dim field As Reflection.FieldInfo = t.GetField(name, flags)
+            If field IsNot Nothing Then Return field.GetValue(obj)
+            Dim prop As Reflection.PropertyInfo = t.GetProperty(name, flags)
+            If prop IsNot Nothing Then Return prop.GetValue(obj, Nothing)
+            Dim method As Reflection.MethodInfo = t.GetMethod(name, flags)
+            If method IsNot Nothing Then Return method.Invoke(obj, args)
+            t = t.BaseType
+        End While
+        Throw New MissingMemberException(obj.GetType().Name, name)
+    End Function
+
+    ''' <summary>
+    ''' Answers a file dialog with path, as if typed and accepted; False for another window.
+    ''' </summary>
+    Public Function AnswerFileDialog(f As Form, path As String) As Boolean
+        If Not f.GetType().FullName.EndsWith("DialogForm") Then Return False
+        Dim owner As Object = Priv(f, "owner")
+        If Not TypeOf owner Is FileDialog Then Return False
+        CType(Priv(owner, "fileNameComboBox"), ComboBox).Text = path
+        Priv(owner, "OnClickOpenSaveButton", Nothing, EventArgs.Empty)
+        Return True
     End Function
 
     Public Sub SetPriv(obj As Object, name As String, value As Object)
