@@ -10,7 +10,7 @@ cp "$packages"/xunit.runner.console/2.9.3/tools/net48/* "$bin"/
 export MONO_IOMAP=all
 status=0
 # The main-window tests run in a process of their own: the program's start allows one start in a process.
-xvfb-run -a -s "-screen 0 1280x1024x24" bash -c '
+xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" bash -c '
     status=0
     for part in "-notrait Part=MainWindow" "-trait Part=MainWindow"; do
         mono "$0"/xunit.console.exe "$0"/TeamTexter.Tests.dll -parallel none -noappdomain $part || status=$?

@@ -43,8 +43,8 @@ Public Class ExportDataDlg
                 For Each us As USER_INFO In members
                     Dim values As New List(Of String)
                     For Each column As String In Columns
-                        Dim holder As Object = Holder(us, column)
-                        values.Add("""" & CStr(holder.GetType().GetField(column).GetValue(holder)).Replace("""", """""") & """")
+                        Dim owner As Object = Holder(us, column)
+                        values.Add("""" & CStr(owner.GetType().GetField(column).GetValue(owner)).Replace("""", """""") & """")
                     Next
                     w.WriteLine(String.Join(",", values))
                 Next

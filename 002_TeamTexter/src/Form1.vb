@@ -247,6 +247,8 @@ Partial Public Class Form1
             AddHandler ViewMember.ChangeUser, AddressOf ChangeMemberView
             AddHandler ViewMember.GroupMenu, AddressOf ViewMemberModView
             TreeView1.ExpandAll()
+            ' Selecting afresh shows the new database's views, even when Messages was selected.
+            TreeView1.SelectedNode = Nothing
             TreeView1.SelectedNode = hTreeIn
         End If
     End Sub

@@ -67,7 +67,7 @@ Public Class MailInTests
         Assert.True(w.WaitFor(Function()
                                   item = list.Items.Cast(Of ListViewItem)().FirstOrDefault(Function(i) i.SubItems(3).Text.StartsWith("Who drives"))
                                   Return item IsNot Nothing
-                              End Function))
+                              End Function), String.Join("|", w.Run(Function() list.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(3).Text).ToArray())))
         Assert.True(w.Run(Function() item.Font.Bold))
         w.Run(Sub()
                   list.SelectedItems.Clear()

@@ -36,7 +36,8 @@ Public Module Ui
                 For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                     If Not seen.Contains(f) AndAlso f.Visible Then
                         seen.Add(f)
-                        answer(f)
+                        ' Answered after the tick, so the timer goes on answering what this opens.
+                        f.BeginInvoke(New Action(Sub() answer(f)))
                     End If
                 Next
             End Sub
