@@ -62,4 +62,17 @@ Public Class MainWindowTests
                                    End Function)
         Assert.Equal("Activate", text)
     End Sub
+    <Fact>
+    Public Sub OptionsFromTheToolsMenuAreSaved()
+        w.Run(Sub() AnswerDialogs(Sub() w.Form.OptionsToolStripMenuItem.PerformClick(),
+                                  Sub(f)
+                                      If TypeOf f Is TTexter.FirstInstall.PropertiesDlg Then
+                                          Find(Of TextBox)(f, "ClubName").Text = "Harbor Lions"
+                                          Click(f, "OK_Button")
+                                      End If
+                                  End Sub))
+        Dim saved As New TTexter.DataBase.MySettings
+        saved.load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "xunit.console.Config"))
+        Assert.Equal("Harbor Lions", saved.ClubName)
+    End Sub
 End Class
