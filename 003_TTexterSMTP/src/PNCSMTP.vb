@@ -144,7 +144,7 @@ Public Class DALBEREX_SMTP
                 myssl = New SslStream(myNetworkStream, False, AddressOf ValidateServerCertificate)
                 Try
                     ' The certificate must be issued for pHost. ValidateServerCertificate rejects
-                    ' policy error that the program's certificate callback does not accept.
+                    ' any policy error that the program's certificate callback does not accept.
                     myssl.AuthenticateAsClient(pHost)
                 Catch e As Exception
                     Console.WriteLine("Exception: {0}", e.Message)
