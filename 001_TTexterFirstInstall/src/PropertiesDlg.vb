@@ -47,24 +47,29 @@ Public Class PropertiesDlg
     End Sub
 
     ''' <summary>
-    ''' Nothing when a box holds a bad value; otherwise a copy of the settings with the boxes' values.
+    ''' Stores the boxes' values into s; False, with s unchanged, when a box holds a bad value.
     ''' </summary>
-    Private Function Edited() As MySettings
-        Dim s As New MySettings
+    Private Function StoreInto(ByVal s As MySettings) As Boolean
         For Each page As SettingsPanel In Pages
-            If Not page.IsValid() Then Return Nothing
+            If Not page.IsValid() Then Return False
         Next
         For Each page As SettingsPanel In Pages
             page.StoreSettings(s)
         Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Nothing when a box holds a bad value; otherwise a copy of the settings with the boxes' values.
+    ''' </summary>
+    Private Function Edited() As MySettings
+        Dim s As New MySettings
+        If Not StoreInto(s) Then Return Nothing
         Return s
     End Function
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
-        If Edited() Is Nothing Then Exit Sub
-        For Each page As SettingsPanel In Pages
-            page.StoreSettings(m_Settings)
-        Next
+        If Not StoreInto(m_Settings) Then Exit Sub
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
