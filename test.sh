@@ -7,6 +7,21 @@ packages=$(dotnet nuget locals global-packages -l | sed 's/^[^:]*: *//')
 # The runner is started from the tests' folder, so the program's "program folder" is that folder.
 bin=tests/TeamTexter.Tests/bin/Debug/net48
 cp "$packages"/xunit.runner.console/2.9.3/tools/net48/* "$bin"/
+# The printer for the print test: a cupsd of this run's own, on a socket in a temporary folder,
+# with CUPS's PDF printer as the default; the tests find it through CUPS_SERVER.
+CUPSDIR=$(mktemp -d)
+mkdir -p "$CUPSDIR/spool" "$CUPSDIR/tmp"
+printf 'Listen %s/cups.sock\nBrowsing No\n<Policy default>\n  <Limit All>\n    Order deny,allow\n  </Limit>\n</Policy>\n' "$CUPSDIR" >"$CUPSDIR/cupsd.conf"
+printf 'ServerRoot %s\nStateDir %s\nCacheDir %s\nRequestRoot %s/spool\nTempDir %s/tmp\nErrorLog %s/error_log\nAccessLog %s/access_log\nPageLog %s/page_log\nSystemGroup root\n' \
+    "$CUPSDIR" "$CUPSDIR" "$CUPSDIR" "$CUPSDIR" "$CUPSDIR" "$CUPSDIR" "$CUPSDIR" "$CUPSDIR" >"$CUPSDIR/cups-files.conf"
+cupsd -f -c "$CUPSDIR/cupsd.conf" -s "$CUPSDIR/cups-files.conf" &
+CUPSPID=$!
+trap 'kill $CUPSPID 2>/dev/null || true; wait $CUPSPID 2>/dev/null || true; rm -rf "$CUPSDIR" || true' EXIT
+export CUPS_SERVER="$CUPSDIR/cups.sock"
+for i in $(seq 30); do [[ "$(lpstat -r 2>&1)" == *"is running"* ]] && break; sleep 1; done
+[[ "$(lpstat -r 2>&1)" == *"is running"* ]] || { cat "$CUPSDIR/error_log"; exit 1; }
+lpadmin -p PDF -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd -E
+lpadmin -d PDF
 export MONO_IOMAP=all
 status=0
 # The main-window tests run in a process of their own: the program's start allows one start in a process.
