@@ -9,6 +9,7 @@ bin=tests/TeamTexter.Tests/bin/Debug/net48
 cp "$packages"/xunit.runner.console/2.9.3/tools/net48/* "$bin"/
 # The printer for the print test: a cupsd of this run's own, on a socket in a temporary folder,
 # with CUPS's PDF printer as the default; the tests find it through CUPS_SERVER.
+PATH="$PATH:/usr/sbin"
 CUPSDIR=$(mktemp -d)
 mkdir -p "$CUPSDIR/spool" "$CUPSDIR/tmp"
 printf 'Listen %s/cups.sock\nBrowsing No\n<Policy default>\n  <Limit All>\n    Order deny,allow\n  </Limit>\n</Policy>\n' "$CUPSDIR" >"$CUPSDIR/cupsd.conf"
