@@ -12,9 +12,26 @@ cp "$packages"/xunit.runner.console/2.9.3/tools/net48/* "$bin"/
 PATH="$PATH:/usr/sbin"
 CUPSDIR=$(mktemp -d)
 mkdir -p "$CUPSDIR/spool" "$CUPSDIR/tmp"
-printf 'Listen %s/cups.sock\nBrowsing No\n<Policy default>\n  <Limit All>\n    Order deny,allow\n  </Limit>\n</Policy>\n' "$CUPSDIR" >"$CUPSDIR/cupsd.conf"
-printf 'ServerRoot %s\nStateDir %s\nCacheDir %s\nRequestRoot %s/spool\nTempDir %s/tmp\nErrorLog %s/error_log\nAccessLog %s/access_log\nPageLog %s/page_log\nSystemGroup root\n' \
-    "$CUPSDIR" "$CUPSDIR" "$CUPSDIR" "$CUPSDIR" "$CUPSDIR" "$CUPSDIR" "$CUPSDIR" "$CUPSDIR" >"$CUPSDIR/cups-files.conf"
+cat >"$CUPSDIR/cupsd.conf" <<EOF
+Listen $CUPSDIR/cups.sock
+Browsing No
+<Policy default>
+  <Limit All>
+    Order deny,allow
+  </Limit>
+</Policy>
+EOF
+cat >"$CUPSDIR/cups-files.conf" <<EOF
+ServerRoot $CUPSDIR
+StateDir $CUPSDIR
+CacheDir $CUPSDIR
+RequestRoot $CUPSDIR/spool
+TempDir $CUPSDIR/tmp
+ErrorLog $CUPSDIR/error_log
+AccessLog $CUPSDIR/access_log
+PageLog $CUPSDIR/page_log
+SystemGroup root
+EOF
 cupsd -f -c "$CUPSDIR/cupsd.conf" -s "$CUPSDIR/cups-files.conf" &
 CUPSPID=$!
 trap 'kill $CUPSPID 2>/dev/null || true; wait $CUPSPID 2>/dev/null || true; rm -rf "$CUPSDIR" || true' EXIT
