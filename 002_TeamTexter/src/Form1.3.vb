@@ -554,7 +554,7 @@ Partial Public Class Form1
             PrintMember(pXC, pd_members(pd_CurrentCnt), pd_Yoffset)
             pd_CurrentCnt += 1
             pd_Yoffset += MEMBERBOX_SZ
-            If (pd_Yoffset <= pXC.PageSettings.PrintableArea.Height - 50) Then
+            If (pd_Yoffset <= PageArea(pXC.PageSettings).Height - 50) Then
                 If (pd_CurrentCnt <= pd_members.Length - 1) Then Continue While
             End If
             Exit While
@@ -575,7 +575,7 @@ Partial Public Class Form1
     Private Function PrintBanner(ByRef evv As System.Drawing.Printing.PrintPageEventArgs) As Integer
         Dim ph As Integer
         Dim pw As Integer
-        Dim PrintableRectangle As RectangleF = evv.PageSettings.PrintableArea
+        Dim PrintableRectangle As RectangleF = PageArea(evv.PageSettings)
 
         Dim regPen As New Pen(Color.Black, 1.0F)
         Dim redPen As New Pen(Color.Red, 1.0F)

@@ -12,6 +12,14 @@ Partial Public Class Form1
 
 #Region " printing "
 
+    ''' <summary>
+    ''' The page's printable area, or the whole page where the printer gives none (Mono's printers).
+    ''' </summary>
+    Private Shared Function PageArea(ByVal settings As PageSettings) As RectangleF
+        If settings.PrintableArea.IsEmpty Then Return settings.Bounds
+        Return settings.PrintableArea
+    End Function
+
     Private Sub PrintMember(ByRef evv As PrintPageEventArgs, ByRef us As TTexter.DataBase.USER_INFO, ByRef yoffset As Integer)
         Dim rectPen As New Pen(Color.Black, 1)
 
@@ -31,7 +39,7 @@ Partial Public Class Form1
         '
         '	Get Users printable area
         '
-        Dim pb As RectangleF = evv.PageSettings.PrintableArea
+        Dim pb As RectangleF = PageArea(evv.PageSettings)
 
         fontsmall = New Font("arial", 8, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
         fontLarge = New Font("arial", 16, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
@@ -174,7 +182,7 @@ Partial Public Class Form1
         '
         '	Get Users printable area
         '
-        Dim pb As RectangleF = evv.PageSettings.PrintableArea
+        Dim pb As RectangleF = PageArea(evv.PageSettings)
 
         fontsmall = New Font("arial", 10, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
         fontLarge = New Font("arial", 20, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))

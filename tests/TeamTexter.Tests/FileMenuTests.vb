@@ -116,4 +116,58 @@ Public Class FileMenuTests
                       Assert.Contains("is not a file of members", report.Single())
                   End Sub)
     End Sub
+
+    ''' <summary>
+    ''' Runs a print menu item with the printer dialog accepted; a preview gives its page count.
+    ''' </summary>
+    Private Function Print(item As ToolStripMenuItem) As Integer
+        Dim pages As Integer = 0
+        UseMenu(item, Sub(f)
+                          If f.GetType().FullName.EndsWith("DialogForm") AndAlso TypeOf Priv(f, "owner") Is PrintDialog Then
+                              CType(Priv(Priv(f, "owner"), "accept_button"), Button).PerformClick()
+                          ElseIf TypeOf f Is PrintPreviewDialog Then
+                              Dim preview As PrintPreviewControl = CType(f, PrintPreviewDialog).PrintPreviewControl
+                              Priv(preview, "GeneratePreview")
+                              pages = CType(Priv(preview, "page_infos"), Drawing.Printing.PreviewPageInfo()).Length
+                              f.Close()
+                          End If
+                      End Sub)
+        Return pages
+    End Function
+
+    <Fact>
+    Public Sub PrintPutsEveryMemberOnOnePage()
+        Dim printed As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Directory.CreateDirectory(printed)
+        Dim before As String() = Directory.GetFiles(printed)
+        Restoring(Sub()
+                      MSettings.g_Options.DatabaseName = TestDb.CopyOfEmptyDatabase()
+                      w.Run(Sub() Priv(w.Form, "OpenDatabase"))
+                      For i As Integer = 1 To 3
+                          Dim u As USER_INFO = TestDb.NewMember("Member" & i, "Card")
+                          u.PhoneNumber = "555123000" & i
+                          w.Db.AddUser(u)
+                      Next
+                      w.SelectNode("Name")
+                      Print(w.Form.PrintToolStripMenuItem)
+                      Assert.Equal(1, Print(w.Form.PrintPreviewToolStripMenuItem))
+                  End Sub)
+        ' The PDF printer writes its file when the job is done; it is read once it is whole.
+        Dim text As String = Nothing
+        Assert.True(w.WaitFor(Function()
+                                  For Each file As String In Directory.GetFiles(printed).Except(before)
+                                      Dim info As New ProcessStartInfo("pdftotext", """" & file & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+                                      Using p As Process = Process.Start(info)
+                                          text = p.StandardOutput.ReadToEnd()
+                                          p.WaitForExit()
+                                          If p.ExitCode = 0 Then Return True
+                                      End Using
+                                  Next
+                                  Return False
+                              End Function, 60))
+        ' pdftotext ends each page with a form feed. (Mono's printer graphics place text in points
+        ' while the layout is in hundredths of an inch, so most of the cards' text is cut off.)
+        Assert.Equal(1, text.Count(Function(c) c = ChrW(12)))
+        Assert.Contains("(555)123-0001", text)
+    End Sub
 End Class

@@ -155,24 +155,4 @@ Public Class MembersTests
         Assert.Contains("CARRIER", offered)
         Assert.Equal("txt.example.com", w.Db.GetOption("TextServices", "CARRIER").Parm1)
     End Sub
-    <Fact>
-    Public Sub PrintPreviewRendersTheMembers()
-        AddMember(w, Sub(f) FillMember(f, "Pia", "Print", "pia@example.org"))
-        Dim members As Integer = w.Db.GetAllUsers().Length
-        Dim pages As Integer = 0
-        w.SelectNode("Name")
-        w.Run(Sub() AnswerDialogs(Sub() w.Form.PrintPreviewToolStripMenuItem.PerformClick(),
-                                  Sub(f)
-                                      If f.GetType().FullName.EndsWith("DialogForm") AndAlso TypeOf Priv(f, "owner") Is PrintDialog Then
-                                          CType(Priv(Priv(f, "owner"), "accept_button"), Button).PerformClick()
-                                      ElseIf TypeOf f Is PrintPreviewDialog Then
-                                          Dim preview As PrintPreviewControl = CType(f, PrintPreviewDialog).PrintPreviewControl
-                                          Priv(preview, "GeneratePreview")
-                                          pages = CType(Priv(preview, "page_infos"), Drawing.Printing.PreviewPageInfo()).Length
-                                          f.Close()
-                                      End If
-                                  End Sub))
-        ' Mono gives the page no printable area, so each member's card comes on a page of its own.
-        Assert.Equal(members, pages)
-    End Sub
 End Class
