@@ -353,12 +353,13 @@ Partial Public Class Form1
             Try
                 ' we have group in hand  and have member in source
                 Dim groupInfo As TTexter.DataBase.GROUP_INFO = CType(DestinationNode.Tag, TTexter.DataBase.GROUP_INFO)
-                Dim UserInfo As TTexter.DataBase.USER_INFO = CType(NodeDraggedAndDropped.Tag, TTexter.DataBase.USER_INFO)
+                Dim UserInfo As TTexter.DataBase.USER_INFO = DBObj.GetUserFromIndex(CType(NodeDraggedAndDropped.Tag, TTexter.DataBase.USER_INFO).InxID)
                 Dim GroupNumber As Integer = groupInfo.Index
                 ' Membership is a flag at the group's Index in the user's Groups array. Dropping
                 ' the same member on the same group twice just writes 1 again.
                 UserInfo.Groups(GroupNumber) = 1
                 DBObj.ModUser(UserInfo)
+                NodeDraggedAndDropped.Tag = UserInfo
                 ViewGroup.Display(groupInfo)
             Catch ex As Exception
 

@@ -183,10 +183,11 @@ Partial Public Class Form1
             g_Options.GroupName = e.Label.Trim
             g_Options.save(g_ConfigFileName)
         ElseIf e.Node.Parent Is hTreeUser Then
-            Dim us As USER_INFO = CType(e.Node.Tag, USER_INFO)
+            Dim us As USER_INFO = DBObj.GetUserFromIndex(CType(e.Node.Tag, USER_INFO).InxID)
             us.Name.SetName(e.Label)
             DBObj.ModUser(us)
             e.Node.Name = e.Label
+            e.Node.Tag = us
         ElseIf e.Node.Parent Is hTreeGroup Then
             Dim gp As GROUP_INFO = CType(e.Node.Tag, GROUP_INFO)
             gp.Name = e.Label.Trim

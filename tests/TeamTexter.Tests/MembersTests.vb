@@ -32,6 +32,37 @@ Public Class MembersTests
         Return w.Run(Function() MSettings.hTreeUser.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
     End Function
 
+    ''' <summary>
+    ''' Edit > Add on the groups root: the group dialog makes the group with these members.
+    ''' </summary>
+    Private Function AddGroup(name As String, ParamArray members() As String) As TTexter.DataBase.GROUP_INFO
+        w.SelectNode("Groups")
+        w.Run(Sub() AnswerDialogs(Sub() w.Form.AddToolStripMenuItem.PerformClick(),
+                                  Sub(f)
+                                      If TypeOf f Is GroupAddUsers Then
+                                          Find(Of TextBox)(f, "TextBox1").Text = name
+                                          For Each item As ListViewItem In Find(Of ListView)(f, "GroupsList").Items
+                                              item.Selected = members.Contains(item.Text)
+                                          Next
+                                          Click(f, "AddBtn")
+                                          Click(f, "BtnSave")
+                                      End If
+                                  End Sub))
+        Return w.Db.GetGroup(name)
+    End Function
+
+    ''' <summary>
+    ''' Drops the member's tree node onto the group's, as a drag in the tree does.
+    ''' </summary>
+    Private Sub DragOnto(member As String, group As String)
+        w.Run(Sub()
+                  Dim node As TreeNode = MSettings.hTreeUser.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = member)
+                  Dim target As TreeNode = MSettings.hTreeGroup.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = group)
+                  Dim at As Drawing.Point = w.Form.TreeView1.PointToScreen(New Drawing.Point(target.Bounds.X + 2, target.Bounds.Y + 2))
+                  Priv(w.Form, "TreeView1_DragDrop", w.Form.TreeView1, New DragEventArgs(New DataObject(node), 0, at.X, at.Y, DragDropEffects.Move, DragDropEffects.Move))
+              End Sub)
+    End Sub
+
     <Fact>
     Public Sub AddedMemberIsStoredAndShownAndABadAddressIsRefused()
         Dim refused As New List(Of String)
@@ -97,19 +128,7 @@ Public Class MembersTests
         AddMember(w, Sub(f) FillMember(f, "Dan", "Dunn", "dan@example.org"))
         AddMember(w, Sub(f) FillMember(f, "Dee", "Dunn", "dee@example.org"))
         AddMember(w, Sub(f) FillMember(f, "Eve", "Dunn", "eve@example.org"))
-        w.SelectNode("Groups")
-        w.Run(Sub() AnswerDialogs(Sub() w.Form.AddToolStripMenuItem.PerformClick(),
-                                  Sub(f)
-                                      If TypeOf f Is GroupAddUsers Then
-                                          Find(Of TextBox)(f, "TextBox1").Text = "DUNNS"
-                                          For Each item As ListViewItem In Find(Of ListView)(f, "GroupsList").Items
-                                              item.Selected = item.Text = "Dunn, Dan" OrElse item.Text = "Dunn, Dee"
-                                          Next
-                                          Click(f, "AddBtn")
-                                          Click(f, "BtnSave")
-                                      End If
-                                  End Sub))
-        Dim group As TTexter.DataBase.GROUP_INFO = w.Db.GetGroup("DUNNS")
+        Dim group As TTexter.DataBase.GROUP_INFO = AddGroup("DUNNS", "Dunn, Dan", "Dunn, Dee")
         Assert.Equal(1, w.Db.GetUser("Dan Dunn").Groups(group.Index))
         Assert.Equal(0, w.Db.GetUser("Eve Dunn").Groups(group.Index))
 
@@ -119,20 +138,27 @@ Public Class MembersTests
         w.SelectNode("Name", "Dunn, Dee")
         Assert.Equal("DUNNS", w.Run(Function() w.Form.Panel2.Controls.OfType(Of ViewMemberPanel)().Single().L_Groups.Items(0).Text))
 
-        ' Eve dragged onto the group.
-        w.Run(Sub()
-                  Dim eve As TreeNode = MSettings.hTreeUser.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "Dunn, Eve")
-                  Dim target As TreeNode = MSettings.hTreeGroup.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "DUNNS")
-                  Dim at As Drawing.Point = w.Form.TreeView1.PointToScreen(New Drawing.Point(target.Bounds.X + 2, target.Bounds.Y + 2))
-                  Dim data As New DataObject(eve)
-                  Priv(w.Form, "TreeView1_DragDrop", w.Form.TreeView1, New DragEventArgs(data, 0, at.X, at.Y, DragDropEffects.Move, DragDropEffects.Move))
-              End Sub)
+        DragOnto("Dunn, Eve", "DUNNS")
         Assert.Equal(1, w.Db.GetUser("Eve Dunn").Groups(group.Index))
 
         w.SelectNode("Groups", "DUNNS")
         w.Run(Sub() Priv(w.Form, "TreeView1_AfterLabelEdit", w.Form.TreeView1, New NodeLabelEditEventArgs(w.Form.TreeView1.SelectedNode, "DUNN_FAMILY")))
         Assert.NotNull(w.Db.GetGroup("DUNN_FAMILY"))
         Assert.Null(w.Db.GetGroup("DUNNS"))
+    End Sub
+
+    <Fact>
+    Public Sub RenameAndDragKeepTheGroupsJoinedInTheGroupDialog()
+        AddMember(w, Sub(f) FillMember(f, "Gil", "Grant", "gil@example.org"))
+        AddMember(w, Sub(f) FillMember(f, "Hal", "Grant", "hal@example.org"))
+        Dim u12 As TTexter.DataBase.GROUP_INFO = AddGroup("U12")
+        Dim keepers As TTexter.DataBase.GROUP_INFO = AddGroup("KEEPERS", "Grant, Gil", "Grant, Hal")
+        w.SelectNode("Name", "Grant, Gil")
+        w.Run(Sub() Priv(w.Form, "TreeView1_AfterLabelEdit", w.Form.TreeView1, New NodeLabelEditEventArgs(w.Form.TreeView1.SelectedNode, "Gilbert Grant")))
+        Assert.Equal(1, w.Db.GetUser("Gilbert Grant").Groups(keepers.Index))
+        DragOnto("Grant, Hal", "U12")
+        Assert.Equal(1, w.Db.GetUser("Hal Grant").Groups(keepers.Index))
+        Assert.Equal(1, w.Db.GetUser("Hal Grant").Groups(u12.Index))
     End Sub
 
     <Fact>
