@@ -94,5 +94,7 @@ Public Class PropertiesDlg
         If s Is Nothing Then Exit Sub
         Dim dlg As New TTexter.Test.ConnectionDlg(s)
         dlg.ShowDialog()
+        ' The certificate prompt stores "always accept" straight into the settings.
+        If m_Settings.SMTPAcceptInvalidCerticicate <> 0 Then CType(Controls.Find("SMTPAcceptInvalidCerticicate", True)(0), CheckBox).Checked = True
     End Sub
 End Class

@@ -33,6 +33,11 @@ Public Class SettingsPanel
             Boxes.Add(parts(0), box)
             y += 26
         Next
+        ' The text boxes stand clear of the longest label and end where they did.
+        Dim x As Integer = Math.Max(170, Controls.OfType(Of Label)().Select(Function(l) l.Right + 10).DefaultIfEmpty(0).Max())
+        For Each box As TextBox In Boxes.Values.OfType(Of TextBox)()
+            box.Bounds = New Rectangle(x, box.Top, 400 - x, box.Height)
+        Next
     End Sub
 
     Private Shared Function Field(ByVal name As String) As FieldInfo
@@ -51,11 +56,12 @@ Public Class SettingsPanel
     End Sub
 
     ''' <summary>
-    ''' False, with a message, when a number box does not hold a number.
+    ''' False, with a message, when a number box (BackupDays too, which is kept as text) does not
+    ''' hold a number.
     ''' </summary>
     Public Function IsValid() As Boolean
         For Each kv As KeyValuePair(Of String, Control) In Boxes
-            If Field(kv.Key).FieldType Is GetType(Integer) AndAlso TypeOf kv.Value Is TextBox AndAlso Not IsNumeric(kv.Value.Text) Then
+            If (Field(kv.Key).FieldType Is GetType(Integer) OrElse kv.Key = "BackupDays") AndAlso TypeOf kv.Value Is TextBox AndAlso Not IsNumeric(kv.Value.Text) Then
                 MsgBox(kv.Value.Tag & " must be a number.", MsgBoxStyle.Exclamation)
                 kv.Value.Focus()
                 Return False

@@ -62,17 +62,39 @@ Public Class MainWindowTests
                                    End Function)
         Assert.Equal("Activate", text)
     End Sub
+    ''' <summary>
+    ''' The connection test in Options meets the test server's self-signed certificate; its prompt
+    ''' is answered "always accept", and OK keeps that choice.
+    ''' </summary>
     <Fact>
-    Public Sub OptionsFromTheToolsMenuAreSaved()
-        w.Run(Sub() AnswerDialogs(Sub() w.Form.OptionsToolStripMenuItem.PerformClick(),
-                                  Sub(f)
-                                      If TypeOf f Is TTexter.FirstInstall.PropertiesDlg Then
-                                          Find(Of TextBox)(f, "ClubName").Text = "Harbor Lions"
-                                          Click(f, "OK_Button")
-                                      End If
-                                  End Sub))
+    Public Sub OptionsFromTheToolsMenuAreSavedWithTheCertificateChoice()
+        MSettings.g_Options.SMTPAcceptInvalidCerticicate = 0
+        Dim options As IAsyncResult = w.Form.BeginInvoke(New Action(
+            Sub() AnswerDialogs(Sub() w.Form.OptionsToolStripMenuItem.PerformClick(),
+                                Sub(f)
+                                    If TypeOf f Is TTexter.FirstInstall.PropertiesDlg Then
+                                        Find(Of TextBox)(f, "ClubName").Text = "Harbor Lions"
+                                        Click(f, "TestButton")
+                                        Click(f, "OK_Button")
+                                    ElseIf TypeOf f Is TTexter.Test.ConnectionDlg Then
+                                        PumpUntil(Function() Find(Of Button)(f, "OK_Button").Text = "DONE", 60)
+                                        Click(f, "OK_Button")
+                                    End If
+                                End Sub)))
+        ' The prompt opens on the TLS handshake's thread while the window's thread waits for it.
+        Dim prompt As Form = Nothing
+        Assert.True(Threading.SpinWait.SpinUntil(Function()
+                                                     prompt = Application.OpenForms.Cast(Of Form)().ToArray().FirstOrDefault(Function(f) TypeOf f Is TTexter.Test.CertificateDlg AndAlso f.Visible)
+                                                     Return prompt IsNot Nothing
+                                                 End Function, 60000))
+        prompt.Invoke(New Action(Sub()
+                                     Find(Of CheckBox)(prompt, "AlwaysCheck").Checked = True
+                                     Click(prompt, "OK_Button")
+                                 End Sub))
+        w.Form.EndInvoke(options)
         Dim saved As New TTexter.DataBase.MySettings
         saved.load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "xunit.console.Config"))
         Assert.Equal("Harbor Lions", saved.ClubName)
+        Assert.Equal(-1, saved.SMTPAcceptInvalidCerticicate)
     End Sub
 End Class

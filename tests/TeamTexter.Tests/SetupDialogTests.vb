@@ -63,12 +63,17 @@ Public Class SetupDialogTests
             Assert.Single(MessageBoxesDuring(Sub() Click(dlg, "OK_Button")))
             Assert.Equal("pop.mail.com", s.POP3Server)
             Find(Of TextBox)(dlg, "POP3Port").Text = "995"
+            Find(Of TextBox)(dlg, "BackupDays").Text = "week"
+            Assert.Single(MessageBoxesDuring(Sub() Click(dlg, "OK_Button")))
+            Assert.Equal("pop.mail.com", s.POP3Server)
+            Find(Of TextBox)(dlg, "BackupDays").Text = "14"
             Find(Of CheckBox)(dlg, "SMTPAcceptInvalidCerticicate").Checked = True
             Find(Of CheckBox)(dlg, "DisplayFirstLast").Checked = True
             Click(dlg, "OK_Button")
         End Using
         Assert.Equal("pop.changed.test", s.POP3Server)
         Assert.Equal(995, s.POP3Port)
+        Assert.Equal("14", s.BackupDays)
         Assert.Equal(-1, s.SMTPAcceptInvalidCerticicate)
         Assert.True(s.DisplayFirstLast)
     End Sub
