@@ -43,7 +43,9 @@ lpadmin -d PDF
 export MONO_IOMAP=all
 status=0
 # The main-window tests run in a process of their own: the program's start allows one start in a process.
+# A window manager, so that the main window can be minimized (the new-mail popup test).
 xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" bash -c '
+    openbox &
     status=0
     for part in "-notrait Part=MainWindow" "-trait Part=MainWindow"; do
         mono "$0"/xunit.console.exe "$0"/TeamTexter.Tests.dll -parallel none -noappdomain $part || status=$?

@@ -474,7 +474,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' type 1 previews, and any other value prints. After the first successful print or preview
     ''' (PPInit), later previews skip the printer dialog and reopen at the last preview window size
-    ''' PX by PY.
+    ''' PX by PY, once a preview has set it.
     ''' </summary>
     Private Sub PrintMembers(ByRef type As Integer, ByRef us() As DataBase.USER_INFO)
         Dim pd As System.Drawing.Printing.PrintDocument
@@ -497,7 +497,7 @@ Partial Public Class Form1
         pd.DefaultPageSettings.Margins.Left = 0
         pd.DefaultPageSettings.Margins.Right = 0
 
-        If (PPInit And type = 1) Then
+        If (PPInit And type = 1 And PX > 0) Then
             pv = New PrintPreviewDialog()
             pv.Document = pd
             pv.Enabled = True

@@ -257,7 +257,7 @@ Public Class InMessageView
                 If found = True Then
                     item.ImageIndex = ImageIndex
                 Else
-                    DisplayMailMessageToList(mail)
+                    DisplayMailMessageToList(mail, True)
                 End If
             End SyncLock
         Catch ex As Exception
@@ -265,7 +265,7 @@ Public Class InMessageView
 
     End Sub
 
-    Private Sub DisplayMailMessageToList(ByRef mail As MAILMESSAGE_DB)
+    Private Sub DisplayMailMessageToList(ByRef mail As MAILMESSAGE_DB, Optional ByVal fetched As Boolean = False)
         Dim ImageIndex As Integer = GetImageNumber(mail)
 
         Dim item As New ListViewItem("", ImageIndex)
@@ -369,9 +369,10 @@ Public Class InMessageView
                 item.SubItems.Add(msgstr.Replace(vbCrLf, " "))
             End If
             item.SubItems.Add(CStr(mel.DeliveryDate))
-            ' The popup fires only for processed mail while the main form is minimized and no wait
-            ' cursor is showing. m_pForm is used here without the check WriteToStatus makes.
-            If Me.Cursor = Cursors.Default AndAlso m_pForm.WindowState = FormWindowState.Minimized AndAlso mail.Stat = EMAIL_STATUS.PROCESSED AndAlso mel.From IsNot Nothing Then
+            ' The popup fires only for a newly fetched plain message (the POP3 worker leaves it
+            ' NEW_MSG) while the main form is minimized and no wait cursor is showing. m_pForm is
+            ' used here without the check WriteToStatus makes.
+            If fetched AndAlso Me.Cursor = Cursors.Default AndAlso m_pForm.WindowState = FormWindowState.Minimized AndAlso mail.Stat = EMAIL_STATUS.NEW_MSG AndAlso mel.From IsNot Nothing Then
                 Dim tmps As String = CType(mel.From, Net.Mail.MailAddress).DisplayName()
                 PopupMessage(tmps, msgstr, sub2)
             End If

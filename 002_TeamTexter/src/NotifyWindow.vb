@@ -73,6 +73,12 @@ Namespace Global.TTexter.NotifyWindow
             MyBase.OnClick(e)
         End Sub
 
+        Protected Overrides Sub OnFormClosed(ByVal e As FormClosedEventArgs)
+            ' A window closed before its time is up must not be ticked again.
+            CloseTimer.Stop()
+            MyBase.OnFormClosed(e)
+        End Sub
+
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
             If BackgroundStyle = BackgroundStyles.Gradient Then
                 Using brush As New Drawing2D.LinearGradientBrush(ClientRectangle, BackColor, GradientColor, Drawing2D.LinearGradientMode.Vertical)

@@ -557,8 +557,8 @@ Public Class POP3ThreadClass
                     End Select
                 Else
                     prt = ""
+                    mailmsg.Stat = DataBase.EMAIL_STATUS.NEW_MSG
                 End If
-                mailmsg.Stat = DataBase.EMAIL_STATUS.NEW_MSG
             Else
                 prt = String.Format("Received Invalid Body <{0}>{1}", parseEmail.From.DisplayName, parseEmail.From.Address)
             End If

@@ -304,10 +304,10 @@ Public Class DalberexMailMessage
     Public Attachments As New List(Of Attachment)
 
     ''' <summary>
-    ''' The subject and the first text/plain body, of this message or of a part nested in it.
+    ''' The first text/plain body, of this message or of a part nested in it, and the subject.
     ''' False when there is no plain text.
     ''' </summary>
-    Public Function GetSubjectBody(ByRef subject As String, ByRef body As String) As Boolean
+    Public Function GetSubjectBody(ByRef body As String, ByRef subject As String) As Boolean
         Dim text As DalberexMailMessage = FindPlain()
         If text Is Nothing Then Return False
         subject = Me.Subject

@@ -139,7 +139,7 @@ Public Class FileMenuTests
     Public Sub PrintPutsEveryMemberOnOnePage()
         Dim printed As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
         Directory.CreateDirectory(printed)
-        Dim before As String() = Directory.GetFiles(printed)
+        Dim started As DateTime = DateTime.UtcNow.AddSeconds(-1)
         Restoring(Sub()
                       MSettings.g_Options.DatabaseName = TestDb.CopyOfEmptyDatabase()
                       w.Run(Sub() Priv(w.Form, "OpenDatabase"))
@@ -155,7 +155,7 @@ Public Class FileMenuTests
         ' The PDF printer writes its file when the job is done; it is read once it is whole.
         Dim text As String = Nothing
         Assert.True(w.WaitFor(Function()
-                                  For Each file As String In Directory.GetFiles(printed).Except(before)
+                                  For Each file As String In Directory.GetFiles(printed).Where(Function(f) IO.File.GetLastWriteTimeUtc(f) >= started)
                                       Dim info As New ProcessStartInfo("pdftotext", """" & file & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
                                       Using p As Process = Process.Start(info)
                                           text = p.StandardOutput.ReadToEnd()

@@ -65,7 +65,7 @@ Public Class MailInTests
         Dim list As ListView = w.Run(Function() Find(Of ListView)(view, "ListView1"))
         Dim item As ListViewItem = Nothing
         Assert.True(w.WaitFor(Function()
-                                  item = list.Items.Cast(Of ListViewItem)().FirstOrDefault(Function(i) i.SubItems(3).Text.StartsWith("Who drives"))
+                                  item = list.Items.Cast(Of ListViewItem)().FirstOrDefault(Function(i) i.SubItems(3).Text = "Carpool")
                                   Return item IsNot Nothing
                               End Function), String.Join("|", w.Run(Function() list.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(3).Text).ToArray())))
         Assert.True(w.Run(Function() item.Font.Bold))
@@ -96,11 +96,11 @@ Public Class MailInTests
         w.SelectNode("Messages")
         Dim view As Control = w.Run(Function() w.Form.Panel2.Controls(0))
         Dim list As ListView = w.Run(Function() Find(Of ListView)(view, "ListView1"))
-        Assert.True(w.WaitFor(Function() list.Items.Cast(Of ListViewItem)().Any(Function(i) i.SubItems(3).Text.StartsWith("Line one"))))
+        Assert.True(w.WaitFor(Function() list.Items.Cast(Of ListViewItem)().Any(Function(i) i.SubItems(3).Text = "Roster")))
         Dim target As String = Path.Combine(Path.GetTempPath(), "roster" & Guid.NewGuid().ToString("N") & ".csv")
         w.Run(Sub()
                   list.SelectedItems.Clear()
-                  list.Items.Cast(Of ListViewItem)().First(Function(i) i.SubItems(3).Text.StartsWith("Line one")).Selected = True
+                  list.Items.Cast(Of ListViewItem)().First(Function(i) i.SubItems(3).Text = "Roster").Selected = True
                   Priv(view, "displayItem")
                   Dim panel As Control = view.Controls.Find("Panel1", False)(0).Controls(0)
                   Assert.Equal("Line one" & vbCrLf & "Line two", Find(Of Control)(view, "Panel3").Controls(0).Text.TrimEnd())
@@ -121,5 +121,40 @@ Public Class MailInTests
             w.Pop.Password = "secret"
         End Try
         Deliver(Mail("late@example.org", "After", "still polling"))
+    End Sub
+
+    <Fact>
+    Public Sub PlainMessageFetchedWhileMinimizedPopsUp()
+        w.Run(Sub() w.Form.WindowState = FormWindowState.Minimized)
+        Dim popup As TTexter.NotifyWindow.NotifyWindow = Nothing
+        Try
+            ' Minimizing takes a window manager (test.sh starts one).
+            Assert.True(w.WaitFor(Function() w.Form.WindowState = FormWindowState.Minimized))
+            Deliver(Mail("""Nia Note"" <nia@example.org>", "Kit", "Bring the orange kit"))
+            Assert.True(w.WaitFor(Function()
+                                      popup = Application.OpenForms.OfType(Of TTexter.NotifyWindow.NotifyWindow)().FirstOrDefault()
+                                      Return popup IsNot Nothing
+                                  End Function))
+            Assert.Equal("From: Nia Note", popup.Title)
+            Assert.Contains("Bring the orange kit", popup.Text)
+        Finally
+            w.Run(Sub()
+                      If popup IsNot Nothing Then popup.Close()
+                      w.Form.WindowState = FormWindowState.Normal
+                  End Sub)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TestMessageIsLoggedAndNotAnswered()
+        Dim log As RichTextBox = w.Run(Function() Find(Of RichTextBox)(CType(Priv(w.Form, "View_LogMessages"), Control), "RichTextBox1"))
+        Deliver(Mail("tester@example.org", "", ".Msg This ia an e-mail message sent"))
+        Assert.True(w.WaitFor(Function() log.Text.Contains("Test Message This ia an e-mail message sent")))
+        ' A later request's answer comes after any answer to the test message.
+        Deliver(Mail("tester@example.org", "", ".help"))
+        Assert.NotNull(ReplyTo("tester@example.org", "Information"))
+        SyncLock w.Smtp.Received
+            Assert.Equal(1, w.Smtp.Recipients.Where(Function(r) r = "tester@example.org").Count())
+        End SyncLock
     End Sub
 End Class

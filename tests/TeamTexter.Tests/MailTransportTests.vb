@@ -80,7 +80,7 @@ Public Class MailTransportTests
         Assert.Equal(MailPriority.High, m.Priority)
         Assert.Equal(New DateTimeOffset(2026, 12, 15, 10, 0, 0, TimeSpan.Zero).LocalDateTime, m.DeliveryDate)
         Dim subject As String = Nothing, body As String = Nothing
-        Assert.True(m.GetSubjectBody(subject, body))
+        Assert.True(m.GetSubjectBody(body, subject))
         Assert.Equal("Café time", subject)
     End Sub
 
@@ -115,7 +115,7 @@ Public Class MailTransportTests
         Assert.Equal("my photo", alt.Entities(0).Body)
         Assert.Equal("html", alt.Entities(1).MediaSubType)
         Dim subject As String = Nothing, body As String = Nothing
-        Assert.True(m.GetSubjectBody(subject, body))
+        Assert.True(m.GetSubjectBody(body, subject))
         Assert.Equal("my photo", body)
 
         Assert.Equal("jpeg", m.Entities(1).MediaSubType)
