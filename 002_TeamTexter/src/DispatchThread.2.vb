@@ -6,8 +6,9 @@ Partial Public Class DispatchThread
     ''' <summary>
     ''' A send request: from the send dialog (Msg_Var -8 all members, -9 the group in Str3, -10 the
     ''' members in Str3 joined with ";", the text in Str2) or from the POP3 worker (an HDR_VAR, the
-    ''' command's words in Str2; -14 the connection test's message, which is only logged). Each recipient gets one stored message for the SMTP worker.
-    ''' Failures are logged, and a POP3 request that fails is answered to its sender.
+    ''' command's words in Str2; -14 the connection test's message, which is only logged). Each
+    ''' recipient gets one stored message for the SMTP worker. Failures are logged, and a POP3
+    ''' request that fails is answered to its sender.
     ''' </summary>
     Private Sub ProcessMailMessage(ByRef msg As DATA_MSG)
         Dim members As New List(Of USER_INFO)

@@ -25,6 +25,9 @@ Public Class MainWindow
         ui = New Thread(
             Sub()
                 Form = New Form1
+                ' A window manager activates the window, which starts the start-up timer: its first
+                ' tick waits until the start below has stepped past the licence check.
+                Form.StartupTimer.Interval = 60000
                 AddHandler Form.Shown, Sub() ready.Set()
                 Application.Run(Form)
             End Sub)
@@ -37,6 +40,7 @@ Public Class MainWindow
                     Sub()
                         SetPriv(Form, "State", 1)
                         SetPriv(Form, "StartApplication", True)
+                        Form.StartupTimer.Interval = 200
                         Form.StartupTimer.Enabled = True
                         PumpUntil(Function() CInt(Priv(Form, "State")) >= 2)
                     End Sub,
