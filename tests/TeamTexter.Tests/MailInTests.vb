@@ -136,6 +136,7 @@ Public Class MailInTests
                                       Return popup IsNot Nothing
                                   End Function))
             Assert.Equal("From: Nia Note", popup.Title)
+            Assert.Equal("Subject: Kit", popup.Subject)
             Assert.Contains("Bring the orange kit", popup.Text)
         Finally
             w.Run(Sub()
