@@ -227,6 +227,13 @@ Public Class DALBEREX_SMTP
                         myNetworkStream.Close()
                         Return "TLS handshake failed: " & e.Message
                     End Try
+                    ' The server forgets what it knew before the handshake, so EHLO is sent again.
+                    cmd = "EHLO " & Environment.MachineName & LineTerm
+                    WriteSSL(cmd)
+                    response = GetSSLResponses(2000)
+                    If response.Substring(0, 3) <> "250" Then
+                        Throw New SMTPException(response)
+                    End If
                     cmd = "AUTH PLAIN " & LineTerm       '12/11/07 auth plain
                     WriteSSL(cmd)
                     response = GetSSLResponse()
@@ -484,12 +491,12 @@ Public Class DALBEREX_SMTP
         If myNetworkStream.CanRead Then
             Dim bytes(1024) As Byte
             Dim numberOfBytesRead As Integer = 0
-            ' Incoming message may be received in one or more sections.
+            ' Incoming message may be received in one or more sections, until its last line.
             Do
                 numberOfBytesRead = myNetworkStream.Read(bytes, 0, bytes.Length)
 
                 data.AppendFormat("{0}", System.Text.Encoding.ASCII.GetString(bytes, 0, numberOfBytesRead))
-            Loop While myNetworkStream.DataAvailable
+            Loop While numberOfBytesRead > 0 AndAlso Not ReplyEnded(data.ToString)
             tracemsg("You received the following message : " & data.ToString)
         Else
             tracemsg("Sorry.  You cannot read from this NetworkStream.")
@@ -501,16 +508,23 @@ Public Class DALBEREX_SMTP
         If myssl.CanRead Then
             Dim bytes(1024) As Byte
             Dim numberOfBytesRead As Integer = 0
-            ' Incoming message may be received in one or more sections.
+            ' Incoming message may be received in one or more sections, until its last line.
             Do
                 numberOfBytesRead = myssl.Read(bytes, 0, bytes.Length)  ' read buffer from master
                 data.AppendFormat("{0}", System.Text.Encoding.ASCII.GetString(bytes, 0, numberOfBytesRead))
-            Loop While myNetworkStream.DataAvailable
+            Loop While numberOfBytesRead > 0 AndAlso Not ReplyEnded(data.ToString)
             tracemsg("You received the following message : " & data.ToString)
         Else
             tracemsg("Sorry.  You cannot read from this NetworkStream.")
         End If
         Return data.ToString
+    End Function
+    ''' <summary>
+    ''' True once the reply ends with its last line: a whole line whose code is not followed by "-".
+    ''' </summary>
+    Private Shared Function ReplyEnded(ByVal reply As String) As Boolean
+        Dim lines() As String = reply.Split(New String() {vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+        Return reply.EndsWith(vbLf) AndAlso lines.Length > 0 AndAlso (lines(lines.Length - 1).Length < 4 OrElse lines(lines.Length - 1)(3) <> "-"c)
     End Function
     Public Function ValidateServerCertificate(ByVal sender As Object, _
    ByVal certificate As X509Certificate, _

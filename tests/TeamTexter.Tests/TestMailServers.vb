@@ -100,7 +100,8 @@ Public MustInherit Class TestServer
 End Class
 
 ''' <summary>
-''' SMTP: 220, EHLO offering STARTTLS and AUTH PLAIN, STARTTLS, AUTH PLAIN, MAIL, RCPT, DATA, QUIT.
+''' SMTP: 220, EHLO offering STARTTLS and AUTH PLAIN (a line at a time, as a slow server sends it),
+''' STARTTLS, AUTH PLAIN (after an EHLO since the last STARTTLS), MAIL, RCPT, DATA, QUIT.
 ''' Received holds each message's DATA text as sent, its dot line included, and Recipients its
 ''' recipient.
 ''' </summary>
@@ -118,6 +119,7 @@ Public Class SmtpTestServer
 
     Protected Overrides Sub Session()
         Dim recipient As String = Nothing
+        Dim greeted As Boolean
         Reply("220 test ESMTP")
         Do
             Dim line As String = ReadLine()
@@ -125,11 +127,20 @@ Public Class SmtpTestServer
             Dim verb As String = line.Split(" "c)(0).ToUpper
             Select Case verb
                 Case "EHLO"
-                    Reply("250-test" & vbCrLf & "250-STARTTLS" & vbCrLf & "250 AUTH PLAIN")
+                    For Each l As String In {"250-test", "250-STARTTLS", "250 AUTH PLAIN"}
+                        Reply(l)
+                        Thread.Sleep(200)
+                    Next
+                    greeted = True
                 Case "STARTTLS"
                     Reply("220 go ahead")
                     StartTls()
+                    greeted = False
                 Case "AUTH"
+                    If Not greeted Then
+                        Reply("503 5.5.1 Error: send HELO/EHLO first")
+                        Continue Do
+                    End If
                     Reply("334 ")
                     Dim given As String = Encoding.ASCII.GetString(Convert.FromBase64String(ReadLine()))
                     Reply(If(given = ChrW(0) & User & ChrW(0) & Password, "235 2.7.0 Authentication successful", "535 5.7.8 Authentication failed"))
