@@ -18,6 +18,7 @@ Public Class AccessDBClass
     Private Const DBfrontstr As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source="
     Private DbConn As OleDbConnection
     Private MutxLockIt As Mutex
+    Private MutxOwned As Boolean
     Private m_Opt As MySettings
     Public DB_OK As Boolean = False
     Public g_exceptionmessage As String
@@ -26,9 +27,9 @@ Public Class AccessDBClass
 
 #Region "DBRelease"
     Public Sub DBrelease()
-        ' ReleaseMutex succeeds only on a thread that owns the mutex. So this must run on the
-        ' thread whose SetDataBaseName call gained ownership.
-        MutxLockIt.ReleaseMutex()
+        ' ReleaseMutex succeeds only on a thread that owns the mutex. So it is called only when
+        ' SetDataBaseName gained ownership, and this must run on that thread.
+        If MutxOwned Then MutxLockIt.ReleaseMutex()
         DbConn.Close()
         DbConn.Dispose()
 
@@ -63,6 +64,7 @@ Public Class AccessDBClass
             ' True only when this call created the mutex. If the constructor throws, the error is
             ' dropped and MutxLockIt keeps its previous value.
             MutxLockIt = New Mutex(True, "SPORTSLogMtx", init22)
+            MutxOwned = init22
         Catch ex As Exception
         End Try
 
@@ -131,12 +133,12 @@ Public Class AccessDBClass
                     g_exceptionmessage = "DB File " + db_str + "Does not Exist"
                     Return RETURN_CODE.Failed
                 End If
-                db_conn_str = String.Format(";User Instance=True;AttachDbFilename={0}", db_str)
+                ' An Access file opens through the Jet provider, as in SetDataBaseName.
+                DbConn.ConnectionString = DBfrontstr + db_str
             Else
                 db_conn_str = String.Format(";persist security info=False;initial catalog={0}", m_Opt.DatabaseName)
+                DbConn.ConnectionString = String.Format("integrated security=SSPI;data source={0}", db_conn_str)
             End If
-
-            DbConn.ConnectionString = String.Format("integrated security=SSPI;data source={0}", db_conn_str)
 
             ' User ID and password are appended only when set, and the password only together with
             ' a user name.
@@ -153,9 +155,10 @@ Public Class AccessDBClass
             DbConn.Close()
             Return RETURN_CODE.OK
         Catch ex As Exception
+            g_exceptionmessage = "CheckDataBase Exception: " + ex.Message.ToString
         End Try
-        ' Any exception while building or opening the connection lands here as Failed, with no
-        ' message recorded.
+        ' Any exception while building or opening the connection lands here as Failed, with its
+        ' message in g_exceptionmessage.
         Return RETURN_CODE.Failed
     End Function
     Public Function GetErrorMsg() As String
@@ -1042,7 +1045,7 @@ Public Class AccessDBClass
             GetStr = GetStr + " LastName = @LAST"
         End If
         If Not uname.FirstName = "" Then
-            GetStr = GetStr + " AND FirstName = @FIRST"
+            GetStr = GetStr + If(uname.LastName = "", "", " AND") + " FirstName = @FIRST"
         End If
         If Not uname.MiddleName = "" Then
             GetStr = GetStr + " AND MiddleName = @MID"

@@ -14,6 +14,18 @@ Public Class DatabaseTests
         Dim file As String = TestDb.CopyOfEmptyDatabase()
         Dim db As New AccessDBClass
         Assert.Equal(0, db.SetDataBaseName(Path.GetDirectoryName(file) & "\" & Path.GetFileName(file)))
+        ' A second object, on another thread, does not own the lock, and still lets go of its connection.
+        Dim err As Exception = Nothing
+        Dim t As New Threading.Thread(Sub()
+                                          Try
+                                              TestDb.OpenCopy().DBrelease()
+                                          Catch ex As Exception
+                                              err = ex
+                                          End Try
+                                      End Sub)
+        t.Start()
+        t.Join()
+        Assert.Null(err)
     End Sub
 
     <Fact>
@@ -26,6 +38,9 @@ Public Class DatabaseTests
         jane.PhotoImage = New Bitmap(4, 3)
         Assert.Equal(1, db.AddUser(jane))
         Assert.Equal(1, db.AddUser(TestDb.NewMember("John", "Smith")))
+        db.AddUser(TestDb.NewMember("Cher", ""))
+        Assert.Equal("Cher", db.GetUser(", Cher").Name.FirstName)
+        db.DelUser(", Cher")
 
         Dim found As USER_INFO = db.GetUser("jane doe")
         Assert.NotNull(found)
