@@ -7,7 +7,7 @@ Imports TTexter.DataBase
 
 Public Class EmailProvider
     Private dlg As MainPage1
-    Private Rb As RadioButton()
+    Private Rb As RadioButton() = {}
     Private EM_Servers() As EM_SERVER_INFO
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         Me.DialogResult = Windows.Forms.DialogResult.OK

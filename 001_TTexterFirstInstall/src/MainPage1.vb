@@ -1,7 +1,7 @@
 Imports TTexter.DataBase
 
 Public Class MainPage1
-    Dim Rb() As RadioButton
+    Dim Rb() As RadioButton = {}
     Dim EM_Servers() As EM_SERVER_INFO
 
     ' Loads the listed servers
@@ -15,7 +15,7 @@ Public Class MainPage1
         If EM_Servers Is Nothing Then
             Return False
         End If
-        ' An empty list reports success without creating any buttons, so Rb stays unset.
+        ' An empty list reports success without creating any buttons, so Rb stays empty.
         If EM_Servers.Length <= 0 Then
             Return True
         End If

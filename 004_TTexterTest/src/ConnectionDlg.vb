@@ -57,6 +57,8 @@ Public Class ConnectionDlg
         ' while the form closes.
         Me.Timer1.Enabled = False
         MDone = True
+        ' A connection still open from the login step is closed.
+        If Smtp_Mail IsNot Nothing Then Smtp_Mail.Close()
         Me.DialogResult = Windows.Forms.DialogResult.Cancel
         Me.Close()
     End Sub

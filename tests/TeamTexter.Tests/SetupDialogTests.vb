@@ -16,6 +16,18 @@ Public Class SetupDialogTests
         Dim page As New MainPage1
         Assert.True(page.loadPage(s))
         Assert.Equal(expected, Choices(page))
+
+        ' Without the list there are no choices, and the settings stay as they were.
+        Dim list As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "EMSERVERS.XML")
+        File.Move(list, list & ".away")
+        Try
+            Dim none As New EmailProvider(s)
+            Assert.Empty(Choices(none))
+            none.GetPage(s)
+            Assert.Equal(New MySettings().POP3Server, s.POP3Server)
+        Finally
+            File.Move(list & ".away", list)
+        End Try
     End Sub
 
     <Fact>
