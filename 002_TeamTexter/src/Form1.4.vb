@@ -313,9 +313,10 @@ Partial Public Class Form1
     'handles TreeView1.DragEnter
     Private Sub TreeView1_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles TreeView1.DragEnter
         '' on drag enter, check we are over a member
-        If TreeView1.SelectedNode.Tag Is Nothing Then Return
-        If Not TreeView1.SelectedNode.Parent Is Nothing Then
-            If TreeView1.SelectedNode.Parent.Text = MSettings.g_Options.MemberName Then
+        Dim DraggedNode As TreeNode = CType(e.Data.GetData("System.Windows.Forms.TreeNode"), TreeNode)
+        If DraggedNode Is Nothing OrElse DraggedNode.Tag Is Nothing Then Return
+        If Not DraggedNode.Parent Is Nothing Then
+            If DraggedNode.Parent.Text = MSettings.g_Options.MemberName Then
                 e.Effect = DragDropEffects.Move
             End If
         End If
@@ -323,7 +324,7 @@ Partial Public Class Form1
     'handles TreeView1.ItemDrag
     Private Sub TreeView1_ItemDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemDragEventArgs) Handles TreeView1.ItemDrag
         ''run treeview on drag  only valid for member  not group/messages/status 
-        Dim ClickNode As System.Windows.Forms.TreeNode = TreeView1.SelectedNode
+        Dim ClickNode As System.Windows.Forms.TreeNode = CType(e.Item, TreeNode)
 
         ' Only children of the member root can be dragged. Roots and group entries are rejected by
         ' comparing their text with the configured names.

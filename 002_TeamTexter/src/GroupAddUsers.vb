@@ -24,14 +24,15 @@ Public Class GroupAddUsers
     Public Sub New(ByRef dbaseptr As TTexter.DataBase.AccessDBClass, ByRef name As String)
         Me.New(dbaseptr)
 
-        gGroup = db.GetGroup(name)
+        Dim found As TTexter.DataBase.GROUP_INFO = db.GetGroup(name)
 
-        ' If the group is missing, gGroup stays Nothing and Status stays ADD_DATA. The Yes/No
-        ' reply is ignored.
-        If gGroup Is Nothing Then
+        ' If the group is missing, gGroup stays the new empty group and Status stays ADD_DATA.
+        ' The Yes/No reply is ignored.
+        If found Is Nothing Then
             MessageBox.Show("Group Not Found?", "", MessageBoxButtons.YesNo)
             Exit Sub
         End If
+        gGroup = found
 
         Status = TTexter.DataBase.MOD_LEVEL.MOD_DATA
 
@@ -142,9 +143,9 @@ Public Class GroupAddUsers
             Return 0
         End If
 
-        ' Indexes 0,1,3 give 2; indexes 0,1,2 give 3. If no gap is found up to count+1, -1 is
+        ' Indexes 0,1,3 give 2; indexes 0,1,2 give 3. If no gap is found up to count+1 (50 at most), -1 is
         ' returned.
-        For x = 0 To count + 1
+        For x = 0 To Math.Min(count + 1, 50)
             If gTmpIndx(x) Is Nothing Then
                 Return x
             End If

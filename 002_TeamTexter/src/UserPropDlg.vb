@@ -612,10 +612,10 @@ Public Class UserPropDlg
                 Groups(gInfo.Index).Name = gInfo.Name
                 Groups(gInfo.Index).Description = gInfo.Description
 
+                'add the item
+                item = GroupsList.Items.Add(gInfo.Name)
+                item.Tag = Groups(gInfo.Index)
             End If
-            'add the item
-            item = GroupsList.Items.Add(gInfo.Name)
-            item.Tag = Groups(gInfo.Index)
 
         End If
     End Sub

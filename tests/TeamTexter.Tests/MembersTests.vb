@@ -140,11 +140,27 @@ Public Class MembersTests
 
         DragOnto("Dunn, Eve", "DUNNS")
         Assert.Equal(1, w.Db.GetUser("Eve Dunn").Groups(group.Index))
+        ' A drag is judged by the node dragged, not the one selected: a group's node starts none.
+        w.Run(Sub()
+                  w.Form.TreeView1.SelectedNode = Nothing
+                  Dim groupNode As TreeNode = MSettings.hTreeGroup.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "DUNNS")
+                  Priv(w.Form, "TreeView1_ItemDrag", w.Form.TreeView1, New ItemDragEventArgs(MouseButtons.Left, groupNode))
+              End Sub)
 
         w.SelectNode("Groups", "DUNNS")
         w.Run(Sub() Priv(w.Form, "TreeView1_AfterLabelEdit", w.Form.TreeView1, New NodeLabelEditEventArgs(w.Form.TreeView1.SelectedNode, "DUNN_FAMILY")))
         Assert.NotNull(w.Db.GetGroup("DUNN_FAMILY"))
         Assert.Null(w.Db.GetGroup("DUNNS"))
+
+        ' The group dialog for a group that is gone opens as a new group.
+        Dim boxes As List(Of String) = w.Run(Function() MessageBoxesDuring(
+            Sub()
+                Using dlg As New GroupAddUsers(w.Db, "GONE")
+                    dlg.Show()
+                    Assert.Equal("", Find(Of TextBox)(dlg, "TextBox1").Text)
+                End Using
+            End Sub))
+        Assert.Equal(New String() {"Group Not Found?"}, boxes)
     End Sub
 
     <Fact>
