@@ -21,15 +21,15 @@ Partial Public Class DispatchThread
 
     Public Event MsgEvent()
 
-    Public OutMsgQue As Queue
-    Public InMsgQueue As Queue
+    Public OutMsgQue As Queue = Queue.Synchronized(New Queue)
+    Public InMsgQueue As Queue = Queue.Synchronized(New Queue)
 
     Public Status As EMAILTH_STATUS
     Public m_pForm As Form1
 
     ''' <summary>
-    ''' The thread starts at once, and the queues are created inside Dispatch, so InMsgQueue and
-    ''' OutMsgQue exist only after that thread has begun running.
+    ''' The thread starts at once. The queues exist from construction and are synchronized, since
+    ''' other threads fill and empty them.
     ''' </summary>
     Public Sub New(ByRef dobj As AccessDBClass, ByVal form As Form1)
         m_DBobj = dobj
@@ -52,14 +52,16 @@ Partial Public Class DispatchThread
     End Sub
 
     Private Sub WriteToEmailMessageList(ByVal mail As MAILMESSAGE_DB)
-        If Not m_pForm Is Nothing Then
-            m_pForm.AddMessageListMember(mail)
+        Dim form As Form1 = m_pForm ' StopIt may clear m_pForm meanwhile
+        If form IsNot Nothing Then
+            form.AddMessageListMember(mail)
         End If
     End Sub
 
     Private Sub WriteToLog(ByVal errorlevel As ALERT_LEVEL, ByVal str As String)
-        If Not m_pForm Is Nothing Then
-            m_pForm.WriteToListBox(errorlevel, -1, str)
+        Dim form As Form1 = m_pForm ' StopIt may clear m_pForm meanwhile
+        If form IsNot Nothing Then
+            form.WriteToListBox(errorlevel, -1, str)
         End If
     End Sub
 
@@ -92,9 +94,6 @@ Partial Public Class DispatchThread
         Dim cmd As Boolean = False
         Dim cnt2 As Integer = 0
         Dim str As String
-
-        InMsgQueue = New Queue
-        OutMsgQue = New Queue
 
         str = "Dispatch Thread " + c_Version + " Started"
         WriteToLog(ALERT_LEVEL.kNormal, str)

@@ -14,8 +14,8 @@ Public Class POP3ThreadClass
     Private m_Set As New ManualResetEvent(False)
     Public m_Kill As New ManualResetEvent(False)
     Private m_Dobj As AccessDBClass
-    Public MsgOutQue As Queue
-    Public MsgInQue As Queue
+    Public MsgOutQue As Queue = Queue.Synchronized(New Queue)
+    Public MsgInQue As Queue = Queue.Synchronized(New Queue)
     Dim WithEvents pop3 As Pop3MailClient
     Private m_SetMsg As ManualResetEvent
     Public m_pForm As Form1
@@ -49,28 +49,33 @@ Public Class POP3ThreadClass
 
 
     Private Sub WriteToEmailMessageList(ByVal mail As DataBase.MAILMESSAGE_DB)
-        If m_pForm IsNot Nothing Then
-            m_pForm.AddMessageListMember(mail)
+        Dim form As Form1 = m_pForm ' StopIt may clear m_pForm meanwhile
+        If form IsNot Nothing Then
+            form.AddMessageListMember(mail)
         End If
     End Sub
     Private Sub WriteToLog(ByVal [err] As DataBase.ALERT_LEVEL, ByVal str As String)
-        If m_pForm IsNot Nothing Then
-            m_pForm.WriteToListBox([err], DataBase.HDR_ID.POP3, str)
+        Dim form As Form1 = m_pForm ' StopIt may clear m_pForm meanwhile
+        If form IsNot Nothing Then
+            form.WriteToListBox([err], DataBase.HDR_ID.POP3, str)
         End If
     End Sub
     Private Sub WriteToStatusBar(ByVal Cmd As Integer, ByVal percent As Integer, ByVal str As String)
-        If m_pForm IsNot Nothing Then
-            m_pForm.WriteToStatus(Cmd, percent, str)
+        Dim form As Form1 = m_pForm ' StopIt may clear m_pForm meanwhile
+        If form IsNot Nothing Then
+            form.WriteToStatus(Cmd, percent, str)
         End If
     End Sub
     Private Sub AddTreeMember(ByVal user As TTexter.DataBase.USER_INFO)
-        If m_pForm IsNot Nothing Then
-            m_pForm.AddTreeMember(user)
+        Dim form As Form1 = m_pForm ' StopIt may clear m_pForm meanwhile
+        If form IsNot Nothing Then
+            form.AddTreeMember(user)
         End If
     End Sub
     Private Sub ModTreeMember(ByVal user As TTexter.DataBase.USER_INFO)
-        If m_pForm IsNot Nothing Then
-            m_pForm.ModTreeMember(user)
+        Dim form As Form1 = m_pForm ' StopIt may clear m_pForm meanwhile
+        If form IsNot Nothing Then
+            form.ModTreeMember(user)
         End If
     End Sub
 #End Region
@@ -119,8 +124,6 @@ Public Class POP3ThreadClass
         Dim inuse As Boolean = False
 
         m_Done = False
-        MsgInQue = New Queue
-        MsgOutQue = New Queue
 
         prt = "POP3 Thread " & c_Version & " Started" & vbCrLf
         If (g_Options.EmailAccount = "") Then
@@ -145,6 +148,9 @@ Public Class POP3ThreadClass
                         If (m_Set.WaitOne(g_Options.MailCheckTimer * 1000, True)) Then
                             m_Set.Reset()
                         End If
+                    Else
+                        ' A queued request only wakes the mail check below.
+                        MsgInQue.Dequeue()
                     End If
 
                     If (m_Done = False And inuse = False) Then

@@ -17,8 +17,8 @@ Public Class SMTPThreadClass
     Private m_Set As New ManualResetEvent(False)
     Public m_Kill As New ManualResetEvent(False)
     Private m_Dobj As AccessDBClass
-    Public MsgOutQue As Queue
-    Public MsgInQue As Queue
+    Public MsgOutQue As Queue = Queue.Synchronized(New Queue)
+    Public MsgInQue As Queue = Queue.Synchronized(New Queue)
     Event MsgEvent(ByVal str As String)
     Private ErrorMsg As String
     Private Smtp_Mail As TTexter.SMTP.DALBEREX_SMTP
@@ -44,21 +44,24 @@ Public Class SMTPThreadClass
     ''' Output is dropped whenever m_pForm is Nothing, which includes any time after StopIt.
     ''' </summary>
     Private Sub WriteToLog(ByVal errorlevel As ALERT_LEVEL, ByVal str As String)
-        If (Not m_pForm Is Nothing) Then
-            m_pForm.WriteToListBox(errorlevel, HDR_ID.SMTP, str)
+        Dim form As Form1 = m_pForm ' StopIt may clear m_pForm meanwhile
+        If form IsNot Nothing Then
+            form.WriteToListBox(errorlevel, HDR_ID.SMTP, str)
         End If
 
     End Sub
 
     Private Sub WriteToEmailMessageList(ByVal mail As MAILMESSAGE_DB)
-        If (Not m_pForm Is Nothing) Then
-            m_pForm.AddMessageListMember(mail)
+        Dim form As Form1 = m_pForm ' StopIt may clear m_pForm meanwhile
+        If form IsNot Nothing Then
+            form.AddMessageListMember(mail)
         End If
 
     End Sub
     Private Sub WriteToStatus(ByVal p1 As Integer, ByVal p2 As Integer, ByVal str As String)
-        If (Not m_pForm Is Nothing) Then
-            m_pForm.WriteToStatus(p1, p2, str)
+        Dim form As Form1 = m_pForm ' StopIt may clear m_pForm meanwhile
+        If form IsNot Nothing Then
+            form.WriteToStatus(p1, p2, str)
         End If
     End Sub
 
@@ -92,8 +95,6 @@ Public Class SMTPThreadClass
         Dim bDone As Boolean = True
         Dim retStr As String
         Try
-            MsgInQue = New QUEUE
-            MsgOutQue = New QUEUE
             str = "SMTP Thread " & c_Version & " Started" & vbCrLf
             If (g_Options.EmailAccount = "") Then
                 str = str & "Email Account Not initialized Check System Options." & vbCrLf
@@ -176,6 +177,9 @@ Public Class SMTPThreadClass
                     Smtp_Mail = Nothing
                 End Try
             Loop
+            If (Not Smtp_Mail Is Nothing) Then
+                Smtp_Mail.SMTPCLose()
+            End If
         Catch ex As Exception
             WriteToLog(ALERT_LEVEL.LOG_FATAL, "Exception " & ex.ToString)
         Finally
@@ -234,8 +238,15 @@ Public Class SMTPThreadClass
             m_Dobj.UpdateMailMessage(mail)
             WriteToEmailMessageList(mail)
 
-        Catch ex As TTexter.SMTP.SMTPException
-            MessageBox.Show(ex.Message, "Send Mail Error")
+        Catch ex As Exception
+            ' A stored mail that cannot be read or has no recipient counts a failed try too, so it
+            ' does not hold back the rest of the batch on every poll.
+            mail.RetryCnt = mail.RetryCnt + 1
+            If (mail.RetryCnt > 5) Then
+                mail.Stat = EMAIL_STATUS.FAIL
+            End If
+            WriteToLog(ALERT_LEVEL.LOG_FATAL, "Send Mail Error " & ex.Message)
+            m_Dobj.UpdateMailMessage(mail)
         End Try
     End Function
 

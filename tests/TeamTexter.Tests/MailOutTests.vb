@@ -88,6 +88,18 @@ Public Class MailOutTests
     End Sub
 
     <Fact>
+    Public Sub StoredMailWithNoRecipientIsCountedAndHoldsBackNoOther()
+        Dim broken As New MAILMESSAGE_DB With {.Stat = EMAIL_STATUS.SENDMSG, .Dir = EMAIL_DIRECTION.SENDING, .ToAddr = "No One",
+                                               .RawEmail = "From: club@example.org" & vbCrLf & "Subject:lost" & vbCrLf & vbCrLf & "lost" & vbCrLf & "." & vbCrLf}
+        w.Db.AddNewMailMessage(broken)
+        w.Db.AddUser(Member("Zed", "Zane", "zed@example.org"))
+        Dim msg As New DATA_MSG With {.Dest_ID = EMAIL_PT_ID.kDispatch, .Msg_Type = DATA_MSG_TYPE.kMailMessage, .Msg_Var = -10, .Str3 = "Zed Zane", .Str2 = "found"}
+        w.Run(Sub() w.Form.SendMessageDlgEventHandler(msg))
+        Assert.True(w.WaitFor(Function() Received("zed@example.org") IsNot Nothing, 60))
+        Assert.True(w.Db.GetMailMessage(broken.IndexID).RetryCnt > 0)
+    End Sub
+
+    <Fact>
     Public Sub ForwardToAllFromAMemberReachesEveryMember()
         Dim kim As USER_INFO = Member("Kim", "Kerr", "kim@example.org")
         w.Db.AddUser(kim)
