@@ -420,6 +420,13 @@ Public Class POP3ThreadClass
                                 us = FindUserFromInput(nameInput, array)
                                 If (Not us Is Nothing) Then
                                     If (us.Length = 1) Then
+                                        ' A member already reached at another address of this kind
+                                        ' is not taken over by a new sender.
+                                        If (If(parseEmail.From.isPhone, us(0).CellPhoneNumber, us(0).Email_Address) <> "") Then
+                                            prt = "User Already Registered"
+                                            WriteToEmailAddress(parseEmail.From, "Reg Error", prt)
+                                            Exit Sub
+                                        End If
                                         regUser = us(0)
                                         ParmData = nameInput
                                         setPicture = False
@@ -627,7 +634,7 @@ Public Class POP3ThreadClass
                 End If
             Else
                 first = nameF(0).Trim
-                If (nameF.Length > 2) Then
+                If (nameF.Length > 1) Then
                     last = nameF(1).Trim
                 End If
             End If

@@ -47,6 +47,18 @@ Public Class MailInTests
         Assert.True(rita.Text_Send)
         Assert.True(w.WaitFor(Function() MSettings.hTreeUser.Nodes.Cast(Of TreeNode)().Any(Function(n) n.Text = "Reyes, Rita")))
         Assert.Contains("Registering Rita Reyes", ReplyTo("5552223333@txt.phone.example", "Reg Confirmation"))
+
+        ' Another phone does not take Rita over.
+        Deliver(Mail("5559990000@txt.phone.example", "", ".reg Rita Reyes"))
+        Assert.Contains("User Already Registered", ReplyTo("5559990000@txt.phone.example", "Reg Error"))
+        Assert.Equal("5552223333", w.Db.GetUser("Rita Reyes").CellPhoneNumber)
+
+        ' A member entered with no phone is found by first and last name, and takes the phone.
+        w.Db.AddUser(TestDb.NewMember("Rob", "Reyes"))
+        w.Db.AddUser(TestDb.NewMember("Rob", "Ross"))
+        Deliver(Mail("5554445555@txt.phone.example", "", ".reg Rob Ross"))
+        Assert.Contains("Rob Ross", ReplyTo("5554445555@txt.phone.example", "Reg Confirmation"))
+        Assert.Equal("5554445555", w.Db.GetUser("Rob Ross").CellPhoneNumber)
     End Sub
 
     <Fact>
