@@ -229,7 +229,8 @@ Partial Public Class DispatchThread
 
     ''' <summary>
     ''' fl counts the leading words taken as the name. "Smith,John" counts as one word, and two
-    ''' plain words count as two. The words after those are appended to outmsg.
+    ''' plain words count as two, or one when only one word follows the first (that word is the
+    ''' message). The words after those are appended to outmsg.
     ''' </summary>
     Public Function FindUserFromInput(ByRef input As String, ByRef outmsg As String) As USER_INFO()
 
@@ -261,7 +262,7 @@ Partial Public Class DispatchThread
                 Else
 
                     Str2 = sArr2(0).Trim
-                    Str1 = sArr(1).Trim
+                    If sArr.Length > 1 Then Str1 = sArr(1).Trim
                 End If
 
             Else
@@ -288,10 +289,10 @@ Partial Public Class DispatchThread
                         fl = 1
                     End If
                 Else
-                    If fl = 0 Then fl = 2
+                    If fl = 0 Then fl = If(Str2 Is Nothing, 1, 2)
                 End If
             Else
-                If fl = 0 Then fl = 2
+                If fl = 0 Then fl = If(Str2 Is Nothing, 1, 2)
             End If
 
             If info2 Is Nothing Then

@@ -109,5 +109,12 @@ Public Class MailOutTests
         Dim everyone As String() = w.Db.GetAllUsers().Where(Function(u) u.uType = "1" AndAlso u.Email_Address <> "" AndAlso Not u.Email_Address.Contains("refused")).Select(Function(u) u.Email_Address).ToArray()
         w.Run(Sub() w.Form.SendMessageDlgEventHandler(msg))
         Assert.True(w.WaitFor(Function() everyone.All(Function(a) Received(a) IsNot Nothing AndAlso Received(a).Contains("Kim Kerr: Game is on")), 60))
+
+        ' To one member by first name: the one word after it is the message.
+        w.Db.AddUser(Member("Quinn", "Quade", "quinn@example.org"))
+        msg.Msg_Var = HDR_VAR.FORWARDSENDMEMBER
+        msg.Str2 = "Quinn thanks"
+        w.Run(Sub() w.Form.SendMessageDlgEventHandler(msg))
+        Assert.True(w.WaitFor(Function() Received("quinn@example.org") IsNot Nothing AndAlso Received("quinn@example.org").Contains("Kim Kerr: thanks"), 60))
     End Sub
 End Class
