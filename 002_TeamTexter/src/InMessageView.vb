@@ -9,6 +9,7 @@ Public Class InMessageView
     Dim m_pForm As Form1
     Dim cp As CPanelOptions
     Dim mutxlock As Mutex
+    Dim mutxOwned As Boolean
 
     Public Sub New(ByRef db As AccessDBClass, ByRef frm As Form1)
 
@@ -22,11 +23,14 @@ Public Class InMessageView
         ' The new Mutex asks for initial ownership, but the constructing thread gets it only when
         ' this call creates the named mutex; mtxCreatedNew reports which case happened.
         mutxlock = New Mutex(True, "InMsgLogMtx", mtxCreatedNew)
+        mutxOwned = mtxCreatedNew
 
     End Sub
 
     Private Sub InMessageView_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
-        mutxlock.ReleaseMutex()
+        ' Only the view that gained ownership releases it; every view closes its handle.
+        If mutxOwned Then mutxlock.ReleaseMutex()
+        mutxlock.Close()
     End Sub
 
     Public Sub Clear()

@@ -95,6 +95,10 @@ Public Class MailInTests
         w.Run(Sub() MessageBoxesDuring(Sub() w.Form.ToolStripButton3.PerformClick()))
         Assert.False(w.Run(Function() list.Items.Contains(item)))
         Assert.Null(w.Db.GetMailMessage(id))
+
+        ' A view made on another thread does not own the messages' lock, and is disposed all the same.
+        Using other As New InMessageView(w.Db, w.Form)
+        End Using
     End Sub
 
     <Fact>
