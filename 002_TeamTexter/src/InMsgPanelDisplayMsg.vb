@@ -77,6 +77,7 @@ Public Class InMsgPanelDisplayMsg
 
                 If M.MediaMainType = "multipart" And M.MediaSubType = "alternative" Then
                     If FindMsgToFillPanel(M.Entities) = True Then
+                        blnOK = True
                         Exit For
                     Else
                         Continue For
@@ -206,6 +207,7 @@ Public Class InMsgPanelDisplayMsg
 
         myStringSize = oGraphics.MeasureString(Me.FromLine.Text, Me.FromLine.Font)
         LineLen = CInt(myStringSize.Width + 1)
+        oGraphics.Dispose()
         Me.Splitter1.SplitPosition = LineLen + 5
 
         If p_RxMsg.Subject Is Nothing = False Then Me.SubjectLine.Text = p_RxMsg.Subject

@@ -125,6 +125,19 @@ Public Class MailInTests
                                 Sub(f) AnswerFileDialog(f, target))
               End Sub)
         Assert.Equal("a,b" & vbCrLf, File.ReadAllText(target))
+
+        ' A mixed message whose alternative part fills the panel shows no second text after it.
+        Dim mixed As String = "From: pat@example.org" & vbCrLf & "Subject: Kit" & vbCrLf &
+            "Content-Type: multipart/mixed; boundary=b1" & vbCrLf & vbCrLf &
+            "--b1" & vbCrLf & "Content-Type: multipart/alternative; boundary=b2" & vbCrLf & vbCrLf &
+            "--b2" & vbCrLf & "Content-Type: text/plain" & vbCrLf & vbCrLf & "Orange kit" & vbCrLf & "--b2--" & vbCrLf &
+            "--b1" & vbCrLf & "Content-Type: text/plain" & vbCrLf & vbCrLf & "Sent from my phone" & vbCrLf & "--b1--" & vbCrLf
+        w.Run(Sub()
+                  Using shown As New InMsgPanelDisplayMsg(New MAILMESSAGE_DB With {.RawEmail = mixed})
+                      shown.DisplayMail(New MAILMESSAGE_DB With {.RawEmail = mixed})
+                      Assert.Equal("Orange kit", Find(Of Control)(shown, "Panel3").Controls.Cast(Of Control)().Single().Text.TrimEnd())
+                  End Using
+              End Sub)
     End Sub
 
     <Fact>
