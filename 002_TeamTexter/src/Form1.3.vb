@@ -498,6 +498,7 @@ Partial Public Class Form1
         pd.DefaultPageSettings.Margins.Right = 0
 
         If (PPInit And type = 1 And PX > 0) Then
+            pd.PrinterSettings = PSet
             pv = New PrintPreviewDialog()
             pv.Document = pd
             pv.Enabled = True
@@ -551,7 +552,7 @@ Partial Public Class Form1
         ' PrintableArea.Height - 50. With a height of 1100, rows start at 100, 150 and so on up to
         ' 1050, which is 20 members per page.
         While (True)
-            PrintMember(pXC, pd_members(pd_CurrentCnt), pd_Yoffset)
+            If (pd_CurrentCnt < pd_members.Length) Then PrintMember(pXC, pd_members(pd_CurrentCnt), pd_Yoffset)
             pd_CurrentCnt += 1
             pd_Yoffset += MEMBERBOX_SZ
             If (pd_Yoffset <= PageArea(pXC.PageSettings).Height - 50) Then
@@ -604,17 +605,18 @@ Partial Public Class Form1
                 ' Adjust dimensions.
                 If (LogoBitmap.Height > LogoBitmap.Width) Then
                     ratio = LogoBitmap.Height / LogoBitmap.Width
-                    rect2.Width = PageRect.Height - 10
-                    rect2.Height = (PageRect.Height - 10) * ratio
+                    rect2.Width = (PageRect.Height - 10) / ratio
+                    rect2.Height = PageRect.Height - 10
                 ElseIf (LogoBitmap.Width > LogoBitmap.Height) Then
                     ratio2 = LogoBitmap.Width / LogoBitmap.Height
-                    rect2.Width = (PageRect.Height - 10) * ratio2
-                    rect2.Height = PageRect.Height - 10
+                    rect2.Width = PageRect.Height - 10
+                    rect2.Height = (PageRect.Height - 10) / ratio2
                 End If
 
                 If (rect2.Width > PageRect.Height) Then rect2.Width = PageRect.Height - 3
                 If (rect2.Height > PageRect.Height) Then rect2.Height = PageRect.Height - 3
                 evv.Graphics.DrawImage(LogoBitmap, rect2, rect, GraphicsUnit.Pixel)
+                LogoBitmap.Dispose()
             Catch ex As Exception
 
             End Try
@@ -633,17 +635,18 @@ Partial Public Class Form1
 
                 If (LogoBitmap2.Height > LogoBitmap2.Width) Then
                     ratio = LogoBitmap2.Height / LogoBitmap2.Width
-                    rect4.Width = PageRect.Height - 10
-                    rect4.Height = (PageRect.Height - 10) * ratio
+                    rect4.Width = (PageRect.Height - 10) / ratio
+                    rect4.Height = PageRect.Height - 10
                 ElseIf (LogoBitmap2.Width > LogoBitmap2.Height) Then
                     ratio2 = LogoBitmap2.Width / LogoBitmap2.Height
-                    rect4.Width = (PageRect.Height - 10) * ratio2
-                    rect4.Height = PageRect.Height - 10
+                    rect4.Width = PageRect.Height - 10
+                    rect4.Height = (PageRect.Height - 10) / ratio2
                 End If
 
                 If (rect4.Width > PageRect.Height) Then rect4.Width = PageRect.Height - 3
                 If (rect4.Height > PageRect.Height) Then rect4.Height = PageRect.Height - 3
                 evv.Graphics.DrawImage(LogoBitmap2, rect4, rect3, GraphicsUnit.Pixel)
+                LogoBitmap2.Dispose()
             Catch ex As Exception
 
             End Try
@@ -677,6 +680,8 @@ Partial Public Class Form1
         evv.Graphics.DrawString(PRtext, NormalFont, System.Drawing.Brushes.Black, New RectangleF(pw + (ph - (PRtext.Length * 8)), PageRect.Height, PRtext.Length * 8, NormalFont.Height), STRFMT)
 
         evv.Graphics.DrawRectangle(redPen, PageRect.X, PageRect.Y, PageRect.Width, PageRect.Height)
+        regPen.Dispose() : redPen.Dispose() : STRFMT.Dispose()
+        NormalFont.Dispose() : BoldFont.Dispose() : HBoldFont.Dispose()
 
         ' Must equal the banner height used for PageRect, because pd_PrintPage places the first
         ' member row at this offset.

@@ -65,9 +65,8 @@ Partial Public Class Form1
             playeralign = New StringFormat
             playeralign.Alignment = StringAlignment.Near
             t1 = us.NickName
-            ' X is fixed at 104 and not offset by rect1.X, while the number box ends at rect1.X +
-            ' 96.
-            evv.Graphics.DrawString(t1, fontLarge, Brushes.Black, New RectangleF(104, rect1.Y + 10, 96, fontLarge.Height), playeralign)
+            ' Just right of the number box, which ends at rect1.X + 96.
+            evv.Graphics.DrawString(t1, fontLarge, Brushes.Black, New RectangleF(rect1.X + 104, rect1.Y + 10, 96, fontLarge.Height), playeralign)
         End If
 
         ' The width makes the name end at the card's right edge. For example, rect1.X 25 and width
@@ -97,7 +96,7 @@ Partial Public Class Form1
         ' The phone column starts 20 units past half the card width, so a width of 760 gives x
         ' 400.
         Dim xloc As Integer = CInt(rect1.Width / 2 + 20)
-        phonerect = New Rectangle(xloc, CType(rect1.Y, Integer), CType(xloc + rect1.X, Integer), CType(rect1.Height, Integer))
+        phonerect = New Rectangle(xloc, CType(rect1.Y, Integer), CType(rect1.X + rect1.Width - xloc, Integer), CType(rect1.Height, Integer))
 
         ' Courier New is fixed-width, so the PadRight(18) on contact names and the six-character
         ' "Phone " and "Cell  " labels line the numbers up in columns. A proportional font would
@@ -106,17 +105,16 @@ Partial Public Class Form1
 
         t1 = "Phone "
         If Not us.PhoneNumber = "" Then
-            ' PhoneNumber must hold only a number, since CDbl throws on anything else and the
-            ' exception leaves this routine. Each "#" is filled from the right and prints nothing
-            ' when no digit is left: 5551234567 prints (555)123-4567, 1234567 prints ()123-4567,
-            ' and leading zeros are dropped.
-            t = CDbl(us.PhoneNumber)
+            ' Only the digits of PhoneNumber count. Each "#" is filled from the right and prints
+            ' nothing when no digit is left: 555-123-4567 prints (555)123-4567, 1234567 prints
+            ' ()123-4567, and leading zeros are dropped.
+            t = PhoneDigits(us.PhoneNumber)
             s = t.ToString("(###)###-####")
             t1 += s
         End If
         t1 += vbCrLf & "Cell  "
         If Not us.CellPhoneNumber = "" Then
-            t = CDbl(us.CellPhoneNumber)
+            t = PhoneDigits(us.CellPhoneNumber)
             s = t.ToString("(###)###-####")
             t1 += s
         End If
@@ -132,12 +130,12 @@ Partial Public Class Form1
                 ' of the column.
                 t1 = String.Concat(t1, vbCrLf & "  ", tmpuser.Name.FullName(True).PadRight(18))
                 If Not tmpuser.PhoneNumber = "" Then
-                    t = CDbl(tmpuser.PhoneNumber)
+                    t = PhoneDigits(tmpuser.PhoneNumber)
                     d = t.ToString("(###)###-#### ")
                     t1 += d
                 End If
                 If Not tmpuser.CellPhoneNumber = "" Then
-                    t = CDbl(tmpuser.CellPhoneNumber)
+                    t = PhoneDigits(tmpuser.CellPhoneNumber)
                     s = t.ToString("Cell (###)###-####")
                     t1 += s
                 End If
@@ -149,19 +147,29 @@ Partial Public Class Form1
             If Not (tmpuser Is Nothing) Then
                 t1 = String.Concat(t1, vbCrLf & "  ", tmpuser.Name.FullName(True).PadRight(18))
                 If Not tmpuser.PhoneNumber = "" Then
-                    t = CDbl(tmpuser.PhoneNumber)
+                    t = PhoneDigits(tmpuser.PhoneNumber)
                     d = t.ToString("(###)###-#### ")
                     t1 += d
                 End If
                 If Not tmpuser.CellPhoneNumber = "" Then
-                    t = CDbl(tmpuser.CellPhoneNumber)
+                    t = PhoneDigits(tmpuser.CellPhoneNumber)
                     s = t.ToString("Cell (###)###-####")
                     t1 += s
                 End If
             End If
         End If
         evv.Graphics.DrawString(t1, fontsmall, Brushes.Black, New RectangleF(phonerect.X, phonerect.Y, phonerect.Width, phonerect.Height), format1)
+        rectPen.Dispose() : penborder.Dispose() : format1.Dispose()
+        fontsmall.Dispose() : fontLarge.Dispose() : fontXLarge.Dispose()
     End Sub
+
+    ''' <summary>
+    ''' The digits of a phone number as entered: "(555) 123-4567" gives 5551234567, and none gives 0.
+    ''' </summary>
+    Private Shared Function PhoneDigits(ByVal phone As String) As Double
+        Dim digits As String = System.Text.RegularExpressions.Regex.Replace(phone, "[^0-9]", "")
+        Return If(digits = "", 0, CDbl(digits))
+    End Function
 
     Private Sub PrintMemberold(ByRef evv As PrintPageEventArgs, ByRef us As TTexter.DataBase.USER_INFO, ByRef yoffset As Integer)
         Dim rectPen As New Pen(Color.Black, 1)

@@ -144,7 +144,9 @@ Public Class FileMenuTests
                       MSettings.g_Options.DatabaseName = TestDb.CopyOfEmptyDatabase()
                       w.Run(Sub() Priv(w.Form, "OpenDatabase"))
                       For i As Integer = 1 To 3
-                          w.Db.AddUser(TestDb.NewMember("Member" & i, "Card"))
+                          Dim card As USER_INFO = TestDb.NewMember("Member" & i, "Card")
+                          card.PhoneNumber = "(555) 123-456" & i
+                          w.Db.AddUser(card)
                       Next
                       w.SelectNode("Name")
                       Print(w.Form.PrintToolStripMenuItem)
