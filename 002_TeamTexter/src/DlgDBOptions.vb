@@ -123,7 +123,11 @@ Public Class DlgDBOptions
         ' SaveName is the Type as loaded, so an option whose Type was changed is still found by
         ' its old key.
         If State = DataBase.MOD_LEVEL.o_section Then
-            'Modify
+            'Modify; a new Type that another option already has is refused, as in add mode.
+            If m_Option.Type <> SaveName AndAlso db.GetOption(m_Option.Category, m_Option.Type) IsNot Nothing Then
+                MsgBox(Label1.Text + " " + m_Option.Type + " Already exis", MsgBoxStyle.Information, "Error")
+                Exit Sub
+            End If
             db.ModOption(m_Option.Category, SaveName, m_Option)
 
         Else

@@ -196,5 +196,19 @@ Public Class MembersTests
                      End Sub)
         Assert.Contains("CARRIER", offered)
         Assert.Equal("txt.example.com", w.Db.GetOption("TextServices", "CARRIER").Parm1)
+
+        ' Another provider edited to the same name is refused.
+        w.Db.AddOption(New TTexter.DataBase.OPTION_INFO With {.Category = "TextServices", .Type = "OTHERCO", .Parm1 = "sms.example.com", .Description = ""})
+        Dim boxes As List(Of String) = w.Run(Function() MessageBoxesDuring(
+            Sub()
+                Using dlg As New DlgDBOptions(w.Db, "TextServices", "OTHERCO")
+                    dlg.Show()
+                    Find(Of TextBox)(dlg, "TextBox1").Text = "Carrier"
+                    Click(dlg, "OK_Button")
+                End Using
+            End Sub))
+        Assert.Single(boxes)
+        Assert.Equal("txt.example.com", w.Db.GetOption("TextServices", "CARRIER").Parm1)
+        Assert.NotNull(w.Db.GetOption("TextServices", "OTHERCO"))
     End Sub
 End Class
