@@ -16,9 +16,9 @@ Public Class StatusMessagesView
 
     Private Sub InMessageView_HandleCreated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.HandleCreated
         Try
-            ' Month and day are not zero-padded, e.g. month 3, day 7 gives "TT37" followed by the
+            ' Month and day are zero-padded, e.g. month 3, day 7 gives "TT0307" followed by the
             ' year.
-            Dim file As String = String.Format("TT{0}{1}{2}.rtf", Now.Month, Now.Day, Now.Year)
+            Dim file As String = String.Format("TT{0:00}{1:00}{2}.rtf", Now.Month, Now.Day, Now.Year)
             RichTextBox1.Font = New Font("Courier New", 9)
             RichTextBox1.WordWrap = False
             RichTextBox1.SelectionIndent = 0
@@ -41,7 +41,7 @@ Public Class StatusMessagesView
 
     Private Sub Save()
         ' Uses m_CurDate rather than Now, so the log is saved under the day it began.
-        Dim file As String = String.Format("TT{0}{1}{2}.rtf", m_CurDate.Month, m_CurDate.Day, m_CurDate.Year)
+        Dim file As String = String.Format("TT{0:00}{1:00}{2}.rtf", m_CurDate.Month, m_CurDate.Day, m_CurDate.Year)
         Dim dir As New IO.DirectoryInfo(My.Application.Info.DirectoryPath & "\LOG\")
         If dir.Exists = False Then
             dir.Create()

@@ -396,11 +396,13 @@ Public Class UserPropDlg
             If InStr(e.Label, " ", CompareMethod.Text) Then
                 'just notifiy the user and return them
                 MessageBox.Show("Group Name Cannot have a Space", "", MessageBoxButtons.OK)
+                e.CancelEdit = True
                 item.BeginEdit()
             Else
                 'check if this is the default entry coming from the add group dialog
                 If e.Label = "New Group" Then
                     MessageBox.Show("Must enter a valid Group Name", "", MessageBoxButtons.OK)
+                    e.CancelEdit = True
                     item.BeginEdit()
                 Else
                     'the name was changed, update our storage and 
@@ -416,6 +418,7 @@ Public Class UserPropDlg
                             ' also rejected.
                             If StrComp(Groups(i).Name, e.Label, CompareMethod.Text) = 0 Then
                                 MessageBox.Show("Group Name must be unique", "", MessageBoxButtons.OK)
+                                e.CancelEdit = True
                                 item.BeginEdit()
                                 Exit Sub
                             End If

@@ -71,9 +71,12 @@ Public Class ViewMemberPanel
         ' running; a name that finds no user leaves the panel unchanged.
         If InLinkLabel Then Exit Sub 'UMM there would be weird stuff if this executed more than once at a time..
         InLinkLabel = True
-        Dim user As TTexter.DataBase.USER_INFO = DBObj.GetUser(name)
-        If user IsNot Nothing Then Me.Display(user)
-        InLinkLabel = False
+        Try
+            Dim user As TTexter.DataBase.USER_INFO = DBObj.GetUser(name)
+            If user IsNot Nothing Then Me.Display(user)
+        Finally
+            InLinkLabel = False
+        End Try
     End Sub
     Public Sub Display(ByVal user As TTexter.DataBase.USER_INFO)
         L_Name.Text = user.Name.FullName(True)
