@@ -67,6 +67,7 @@ Partial Public Class Form1
             t1 = us.NickName
             ' Just right of the number box, which ends at rect1.X + 96.
             evv.Graphics.DrawString(t1, fontLarge, Brushes.Black, New RectangleF(rect1.X + 104, rect1.Y + 10, 96, fontLarge.Height), playeralign)
+            playeralign.Dispose()
         End If
 
         ' The width makes the name end at the card's right edge. For example, rect1.X 25 and width
@@ -101,6 +102,7 @@ Partial Public Class Form1
         ' Courier New is fixed-width, so the PadRight(18) on contact names and the six-character
         ' "Phone " and "Cell  " labels line the numbers up in columns. A proportional font would
         ' scatter them.
+        fontsmall.Dispose()
         fontsmall = New Font("Courier New", 8, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
 
         t1 = "Phone "

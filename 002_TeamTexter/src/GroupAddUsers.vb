@@ -143,9 +143,9 @@ Public Class GroupAddUsers
             Return 0
         End If
 
-        ' Indexes 0,1,3 give 2; indexes 0,1,2 give 3. If no gap is found up to count+1 (50 at most), -1 is
-        ' returned.
-        For x = 0 To Math.Min(count + 1, 50)
+        ' Indexes 0,1,3 give 2; indexes 0,1,2 give 3. If no gap is found up to count+1 (at most
+        ' the last slot of gTmpIndx), -1 is returned.
+        For x = 0 To Math.Min(count + 1, gTmpIndx.Length - 1)
             If gTmpIndx(x) Is Nothing Then
                 Return x
             End If
