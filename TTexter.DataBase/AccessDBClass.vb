@@ -55,43 +55,34 @@ Public Class AccessDBClass
         End If
     End Function
     Public Function SetDataBaseName(ByVal dbstr As String) As Integer
-        Dim b11 As Byte
-        Dim u11 As String
-        Dim init22 As Boolean = False
+        Dim createdNew As Boolean = False
         DB_OK = False
         Try
-            ' This requests a named, system-wide mutex with initial ownership. init22 comes back
+            ' This requests a named, system-wide mutex with initial ownership. createdNew comes back
             ' True only when this call created the mutex. If the constructor throws, the error is
             ' dropped and MutxLockIt keeps its previous value.
-            MutxLockIt = New Mutex(True, "SPORTSLogMtx", init22)
-            MutxOwned = init22
+            MutxLockIt = New Mutex(True, "SPORTSLogMtx", createdNew)
+            MutxOwned = createdNew
         Catch ex As Exception
         End Try
 
         g_exceptionmessage = ""
         g_exceptionwarning = ""
         SetDataBaseName = 0
-        u11 = Space(128)
         Try
-            Dim f11 As Integer
-            Dim i11 As Integer
-
-            i11 = 0
-            f11 = 0
             DbConn = New OleDbConnection
             DbConn.ConnectionString = DBfrontstr + Trim(dbstr)
             ' The connection string is kept in g_exceptionwarning so it is reported along with any
             ' failure.
             g_exceptionwarning = DBfrontstr + Trim(dbstr)
 
-            i11 = 0
             ' Opening and closing at once only proves the database can be reached. DB_OK becomes
             ' True only if both succeed, and the connection is left closed for the data methods.
             DbConn.Open()
             DbConn.Close()
 
         Catch ex As Exception
-            g_exceptionmessage = "SetDataBaseName Exception: " + ex.Message.ToString
+            g_exceptionmessage = "SetDataBaseName Exception: " + ex.Message
             Return -1
         End Try
         DB_OK = True
@@ -155,7 +146,7 @@ Public Class AccessDBClass
             DbConn.Close()
             Return RETURN_CODE.OK
         Catch ex As Exception
-            g_exceptionmessage = "CheckDataBase Exception: " + ex.Message.ToString
+            g_exceptionmessage = "CheckDataBase Exception: " + ex.Message
         End Try
         ' Any exception while building or opening the connection lands here as Failed, with its
         ' message in g_exceptionmessage.
@@ -209,7 +200,7 @@ Public Class AccessDBClass
                     grouplist = FillGroupFromRow(sqlTable.Rows(0))
                 End If
             Catch ex As OleDbException
-                g_exceptionmessage = "LookupGroup: " + ex.Message.ToString
+                g_exceptionmessage = "LookupGroup: " + ex.Message
                 Return Nothing
             End Try
         End SyncLock
@@ -259,7 +250,7 @@ Public Class AccessDBClass
                     Next
                 End If
             Catch ex As OleDbException
-                g_exceptionmessage = "GetGroups: " + ex.Message.ToString
+                g_exceptionmessage = "GetGroups: " + ex.Message
             End Try
         End SyncLock
         Return thelist
@@ -298,7 +289,7 @@ Public Class AccessDBClass
                     dbGroup = FillGroupFromRow(sqlTable.Rows(0))
                 End If
             Catch ex As OleDbException
-                g_exceptionmessage = "GetGroup: " + ex.Message.ToString
+                g_exceptionmessage = "GetGroup: " + ex.Message
                 Return Nothing
             End Try
         End SyncLock
@@ -356,7 +347,6 @@ Public Class AccessDBClass
         ' column.
         Dim Pic() As Byte = New Byte() {0}
         Dim CMD As OleDbCommand
-        Dim b11 As Byte
         Dim STR As String
         Dim size_of_d As Integer
 
@@ -402,7 +392,7 @@ Public Class AccessDBClass
                 AddGroup = CMD.ExecuteNonQuery()
                 DbConn.Close()
             Catch ex As OleDbException
-                g_exceptionmessage = "AddGroup(GroupsTbl): " + ex.Message.ToString
+                g_exceptionmessage = "AddGroup(GroupsTbl): " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
@@ -454,7 +444,7 @@ Public Class AccessDBClass
                 ModGroup = CMD.ExecuteNonQuery()
                 DbConn.Close()
             Catch ex As OleDbException
-                g_exceptionmessage = "ModGroup: " + ex.Message.ToString
+                g_exceptionmessage = "ModGroup: " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
@@ -501,7 +491,7 @@ Public Class AccessDBClass
                 DelGroup = CMD.ExecuteNonQuery()
                 DbConn.Close()
             Catch ex As Exception
-                g_exceptionmessage = "DelGroup(GroupsTbl): " + ex.Message.ToString
+                g_exceptionmessage = "DelGroup(GroupsTbl): " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
@@ -598,7 +588,7 @@ Public Class AccessDBClass
                     Next
                 End If
             Catch ex As OleDbException
-                g_exceptionmessage = "ModGroup: " + ex.Message.ToString
+                g_exceptionmessage = "ModGroup: " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
@@ -652,7 +642,7 @@ Public Class AccessDBClass
                     DbConn.Close()
                 End If
             Catch ex As OleDbException
-                g_exceptionmessage = "ModGroup: " + ex.Message.ToString
+                g_exceptionmessage = "ModGroup: " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
@@ -749,7 +739,7 @@ Public Class AccessDBClass
                     Next
                 End If
             Catch ex As OleDbException
-                g_exceptionmessage = "LookupUser: " + ex.Message.ToString
+                g_exceptionmessage = "LookupUser: " + ex.Message
                 Return Nothing
             End Try
         End SyncLock
@@ -787,7 +777,7 @@ Public Class AccessDBClass
                     user = FillUserFromRow(SQL_Table.Rows(0))
                 End If
             Catch ex As OleDbException
-                g_exceptionmessage = "LookupUser: " + ex.Message.ToString
+                g_exceptionmessage = "LookupUser: " + ex.Message
                 Return Nothing
             End Try
         End SyncLock
@@ -825,7 +815,7 @@ Public Class AccessDBClass
                     user = FillUserFromRow(SQL_Table.Rows(0))
                 End If
             Catch ex As OleDbException
-                g_exceptionmessage = "LookupUser: " + ex.Message.ToString
+                g_exceptionmessage = "LookupUser: " + ex.Message
                 Return Nothing
             End Try
         End SyncLock
@@ -863,7 +853,7 @@ Public Class AccessDBClass
                     dbUser = FillUserFromRow(SQL_Table.Rows(0))
                 End If
             Catch ex As OleDbException
-                g_exceptionmessage = "GetUserFromIndex: " + ex.Message.ToString
+                g_exceptionmessage = "GetUserFromIndex: " + ex.Message
                 Return Nothing
             End Try
         End SyncLock
@@ -901,7 +891,7 @@ Public Class AccessDBClass
                     dbUser = FillUserFromRow(SQL_Table.Rows(0))
                 End If
             Catch ex As OleDbException
-                g_exceptionmessage = "GetAllUsers: " + ex.Message.ToString
+                g_exceptionmessage = "GetAllUsers: " + ex.Message
                 Return Nothing
             End Try
         End SyncLock
@@ -958,7 +948,7 @@ Public Class AccessDBClass
                     dbUser = FillUserFromRow(SQL_Table.Rows(0))
                 End If
             Catch ex As OleDbException
-                g_exceptionmessage = "GetAllUsers: " + ex.Message.ToString
+                g_exceptionmessage = "GetAllUsers: " + ex.Message
                 Return Nothing
             End Try
         End SyncLock
@@ -1008,7 +998,7 @@ Public Class AccessDBClass
                 End If
 
             Catch ex As OleDbException
-                g_exceptionmessage = "GetAllUsers: " + ex.Message.ToString
+                g_exceptionmessage = "GetAllUsers: " + ex.Message
                 ' The error dialog is shown while the lock is held, so other threads of this
                 ' process wait until it is dismissed. Users collected before the error are still
                 ' returned.
@@ -1093,7 +1083,7 @@ Public Class AccessDBClass
                     GetUser = True
                 End If
             Catch ex As OleDbException
-                g_exceptionmessage = "GetAllUsers: " + ex.Message.ToString
+                g_exceptionmessage = "GetAllUsers: " + ex.Message
             End Try
         End SyncLock
     End Function
@@ -1164,7 +1154,7 @@ Public Class AccessDBClass
                     Next
                 End If
             Catch ex As OleDbException
-                g_exceptionmessage = "GetAllUsers: " + ex.Message.ToString
+                g_exceptionmessage = "GetAllUsers: " + ex.Message
                 MsgBox(g_exceptionmessage, vbOKOnly, "Errror")
             End Try
         End SyncLock
@@ -1305,7 +1295,6 @@ Public Class AccessDBClass
     Public Function AddUser(ByVal user As USER_INFO) As Integer
         Dim Pic() As Byte = New Byte() {0}
         Dim CMD As OleDbCommand
-        Dim b11 As Byte
         Dim STR As String
         Dim size_of_d As Integer
 
@@ -1379,7 +1368,7 @@ Public Class AccessDBClass
                 AddUser = CMD.ExecuteNonQuery()
                 DbConn.Close()
             Catch ex As OleDbException
-                g_exceptionmessage = "EntryNew(UsersTbl): " + ex.Message.ToString
+                g_exceptionmessage = "EntryNew(UsersTbl): " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
@@ -1468,7 +1457,7 @@ Public Class AccessDBClass
                 ModUser = CMD.ExecuteNonQuery()
                 DbConn.Close()
             Catch ex As OleDbException
-                g_exceptionmessage = "ModUser: " + ex.Message.ToString
+                g_exceptionmessage = "ModUser: " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
@@ -1516,7 +1505,7 @@ Public Class AccessDBClass
                 DelUser = CMD.ExecuteNonQuery()
                 DbConn.Close()
             Catch ex As Exception
-                g_exceptionmessage = "DelUser(UserTbl): " + ex.Message.ToString
+                g_exceptionmessage = "DelUser(UserTbl): " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
@@ -1605,7 +1594,7 @@ Public Class AccessDBClass
                 End If
 
             Catch ex As OleDbException
-                g_exceptionmessage = "GetAllOptions: " + ex.Message.ToString
+                g_exceptionmessage = "GetAllOptions: " + ex.Message
                 Return Nothing
             End Try
         End SyncLock
@@ -1662,7 +1651,7 @@ Public Class AccessDBClass
 
 
             Catch ex As OleDbException
-                g_exceptionmessage = "GetOptions: " + ex.Message.ToString
+                g_exceptionmessage = "GetOptions: " + ex.Message
 
             End Try
         End SyncLock
@@ -1712,7 +1701,7 @@ Public Class AccessDBClass
 
 
             Catch ex As OleDbException
-                g_exceptionmessage = "GetAllOptions: " + ex.Message.ToString
+                g_exceptionmessage = "GetAllOptions: " + ex.Message
                 Return Nothing
             End Try
         End SyncLock
@@ -1762,7 +1751,7 @@ Public Class AccessDBClass
 
 
             Catch ex As OleDbException
-                g_exceptionmessage = "GetAllOptions: " + ex.Message.ToString
+                g_exceptionmessage = "GetAllOptions: " + ex.Message
                 Return Nothing
             End Try
         End SyncLock
@@ -1794,7 +1783,7 @@ Public Class AccessDBClass
                 AddOption = CMD.ExecuteNonQuery()
                 DbConn.Close()
             Catch ex As OleDbException
-                g_exceptionmessage = "AddOption(OptionsTbl): " + ex.Message.ToString
+                g_exceptionmessage = "AddOption(OptionsTbl): " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
@@ -1831,7 +1820,7 @@ Public Class AccessDBClass
                 ModOption = CMD.ExecuteNonQuery()
                 DbConn.Close()
             Catch ex As OleDbException
-                g_exceptionmessage = "ModOption: " + ex.Message.ToString
+                g_exceptionmessage = "ModOption: " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
@@ -1866,7 +1855,7 @@ Public Class AccessDBClass
                 DelOption = CMD.ExecuteNonQuery()
                 DbConn.Close()
             Catch ex As Exception
-                g_exceptionmessage = "DelOption(OptionsTbl): " + ex.Message.ToString
+                g_exceptionmessage = "DelOption(OptionsTbl): " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
@@ -1932,7 +1921,7 @@ Public Class AccessDBClass
                 End If
 
             Catch ex As OleDbException
-                g_exceptionmessage = "GetNewMailMessages: " + ex.Message.ToString
+                g_exceptionmessage = "GetNewMailMessages: " + ex.Message
             End Try
         End SyncLock
         Return emaillist
@@ -1978,7 +1967,7 @@ Public Class AccessDBClass
                 End If
 
             Catch ex As OleDbException
-                g_exceptionmessage = "GetAllMailMessages: " + ex.Message.ToString
+                g_exceptionmessage = "GetAllMailMessages: " + ex.Message
             End Try
         End SyncLock
         Return email
@@ -2030,7 +2019,7 @@ Public Class AccessDBClass
                 End If
 
             Catch ex As OleDbException
-                g_exceptionmessage = "GetAllMailMessages: " + ex.Message.ToString
+                g_exceptionmessage = "GetAllMailMessages: " + ex.Message
             End Try
         End SyncLock
         Return emaillist
@@ -2128,7 +2117,7 @@ Public Class AccessDBClass
                     AddNewMailMessage = CMD.ExecuteNonQuery()
                     DbConn.Close()
                 Catch ex As Exception
-                    g_exceptionmessage = "AddMailMessage(GroupsTbl): " + ex.Message.ToString
+                    g_exceptionmessage = "AddMailMessage(GroupsTbl): " + ex.Message
                     If DbConn.State <> ConnectionState.Closed Then
                         DbConn.Close()
                     End If
@@ -2136,7 +2125,7 @@ Public Class AccessDBClass
                 End Try
             End SyncLock
         Catch ex As Exception
-            g_exceptionmessage = "AddMailMessage: " + ex.Message.ToString
+            g_exceptionmessage = "AddMailMessage: " + ex.Message
             If DbConn.State <> ConnectionState.Closed Then
                 DbConn.Close()
             End If
@@ -2172,7 +2161,7 @@ Public Class AccessDBClass
                 UpdateMailMessage = CMD.ExecuteNonQuery()
                 DbConn.Close()
             Catch ex As OleDbException
-                g_exceptionmessage = "ModMailMessage: " + ex.Message.ToString
+                g_exceptionmessage = "ModMailMessage: " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
@@ -2207,7 +2196,7 @@ Public Class AccessDBClass
                 DelAlertMessageFromDate = CMD.ExecuteNonQuery()
                 DbConn.Close()
             Catch ex As Exception
-                g_exceptionmessage = "DelAlertMessageFromDate(): " + ex.Message.ToString
+                g_exceptionmessage = "DelAlertMessageFromDate(): " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If
@@ -2238,7 +2227,7 @@ Public Class AccessDBClass
                 DelMailMessage = CMD.ExecuteNonQuery()
                 DbConn.Close()
             Catch ex As Exception
-                g_exceptionmessage = "DelMailMessage(): " + ex.Message.ToString
+                g_exceptionmessage = "DelMailMessage(): " + ex.Message
                 If DbConn.State <> ConnectionState.Closed Then
                     DbConn.Close()
                 End If

@@ -3,9 +3,6 @@ Imports System.Xml
 Public Class CEMServers
     Public Shared Function load(ByVal name As String) As EM_SERVER_INFO()
         Dim servers As EM_SERVER_INFO() = Nothing, servers_pos As Integer
-        Dim eservers As EM_SERVER_INFO
-        Dim tmp As String
-        Dim rval As Boolean
         Dim item As Integer
         Dim node As XmlNode
         Dim nodes As XmlNodeList

@@ -10,7 +10,7 @@ Public Module DEFINES
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''
     'Convert a delimited string list into a String Array
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''
-    Function StrTok(ByRef instr As String, ByVal SplitStr As String) As Object
+    Function StrTok(ByRef instr As String, ByVal SplitStr As String) As String()
         ' Stays Nothing when instr has no non-empty piece, so callers get Nothing rather than an
         ' empty array. instr is only read, despite being passed ByRef.
         Dim list() As String = Nothing
@@ -32,7 +32,6 @@ Public Module DEFINES
                 list(i) = k
             End If
         Next
-        ' The result is a String() typed as Object, so callers need to cast it back.
         Return list
     End Function
 End Module

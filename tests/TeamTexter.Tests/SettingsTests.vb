@@ -77,7 +77,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub StrTokDropsEmptyPiecesAndGivesNothingForNone()
         Dim s As String = "a,,b,"
-        Assert.Equal(New String() {"a", "b"}, CType(DEFINES.StrTok(s, ","), String()))
+        Assert.Equal(New String() {"a", "b"}, DEFINES.StrTok(s, ","))
         s = ",,"
         Assert.Null(DEFINES.StrTok(s, ","))
     End Sub
