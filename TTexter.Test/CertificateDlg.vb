@@ -3,10 +3,10 @@ Imports System.Security.Cryptography.X509Certificates
 
 ''' <summary>
 ''' Asks whether to accept a server certificate that has errors. OK accepts, Cancel refuses;
-''' m_Prompt says the user wants such certificates always accepted.
+''' m_AlwaysAccept says the user wants such certificates always accepted.
 ''' </summary>
 Public Class CertificateDlg
-    Public m_Prompt As Boolean
+    Public m_AlwaysAccept As Boolean
 
     Public Sub New(ByVal certificate As X509Certificate, ByVal errors As SslPolicyErrors)
 
@@ -22,7 +22,7 @@ Public Class CertificateDlg
     End Sub
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
-        m_Prompt = Me.AlwaysCheck.Checked
+        m_AlwaysAccept = Me.AlwaysCheck.Checked
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub

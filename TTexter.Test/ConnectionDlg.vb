@@ -23,7 +23,7 @@ Public Class ConnectionDlg
     Dim Lv5 As ListViewItem
     Dim Lv6 As ListViewItem
 
-    Dim Opt As System_Options
+    Dim Opt As SYSTEM_OPTIONS
 
     ''' <summary>
     ''' 0 and 1 are the SMTP lookup and login, 2 the test send, 3 and 4 the POP3 lookup and connect,
@@ -199,7 +199,7 @@ Public Class ConnectionDlg
                                 Me.ErrorsMsg.SelectionColor = Color.Green
                                 Me.ErrorsMsg.AppendText("SMTP Connecting" & vbCr)
                                 Me.ErrorsMsg.SelectionColor = Color.Red
-                                Me.ErrorsMsg.AppendText(vbTab & ex.Message.ToString & vbCr & vbCr)
+                                Me.ErrorsMsg.AppendText(vbTab & ex.Message & vbCr & vbCr)
                                 Smtp_Mail.SMTPCLose()
                                 Smtp_Mail = Nothing
                             Catch ex As Exception

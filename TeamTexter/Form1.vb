@@ -111,7 +111,7 @@ Partial Public Class Form1
         End If
         Dim CertDlg As New TTexter.Test.CertificateDlg(certificate, sslPolicyErrors)
         If CertDlg.ShowDialog() = DialogResult.OK Then
-            If CertDlg.m_Prompt Then
+            If CertDlg.m_AlwaysAccept Then
                 g_Options.SMTPAcceptInvalidCerticicate = -1
             End If
             Return True

@@ -98,7 +98,7 @@ Public Class SetupDialogTests
             Find(Of CheckBox)(dlg, "AlwaysCheck").Checked = True
             Click(dlg, "OK_Button")
             Assert.Equal(DialogResult.OK, dlg.DialogResult)
-            Assert.True(dlg.m_Prompt)
+            Assert.True(dlg.m_AlwaysAccept)
         End Using
     End Sub
 
