@@ -54,60 +54,60 @@ Public Class DALBEREX_SMTP
             TraceFlag = False
         End If
     End Sub
-    Property EnableSsl()
+    Property EnableSsl() As Boolean
         Get
             Return UseSSL
         End Get
-        Set(ByVal value)
+        Set(ByVal value As Boolean)
             UseSSL = value
         End Set
 
     End Property
-    Property Host()
+    Property Host() As String
         Get
             Return pHost
         End Get
-        Set(ByVal value)
+        Set(ByVal value As String)
             pHost = value
         End Set
     End Property
-    Property Port()
+    Property Port() As Integer
         Get
             Return pPort
         End Get
-        Set(ByVal value)
+        Set(ByVal value As Integer)
             pPort = value
         End Set
     End Property
-    Property UserName()
+    Property UserName() As String
         Get
             Return pUser
         End Get
-        Set(ByVal value)
+        Set(ByVal value As String)
             pUser = value
         End Set
     End Property
-    Property Password()
+    Property Password() As String
         Get
             Return pPassword
         End Get
-        Set(ByVal value)
+        Set(ByVal value As String)
             pPassword = value
         End Set
     End Property
-    Property Timeout()
+    Property Timeout() As Integer
         Get
             Return pTimeout
         End Get
-        Set(ByVal value)
+        Set(ByVal value As Integer)
             pTimeout = value
         End Set
     End Property
-    Property Priority()
+    Property Priority() As Integer
         Get
             Return pPriority
         End Get
-        Set(ByVal value)
+        Set(ByVal value As Integer)
             pPriority = value
         End Set
     End Property
@@ -243,7 +243,7 @@ Public Class DALBEREX_SMTP
                     Dim base64 As String
                     tracemsg("USERCODE = " & UserName)
                     ' This path lowercases the user name. The direct-TLS path sends it unchanged.
-                    Dim b() As Byte = System.Text.Encoding.ASCII.GetBytes(ControlChars.NullChar + UserName.tolower + ControlChars.NullChar + Password) '11/19/07 build user/password
+                    Dim b() As Byte = System.Text.Encoding.ASCII.GetBytes(ControlChars.NullChar + UserName.ToLower + ControlChars.NullChar + Password) '11/19/07 build user/password
                     base64 = Convert.ToBase64String(b)      '11/19/07 convert to base64
                     cmd = base64 & LineTerm
                     Dim saveTrace As Boolean = TraceFlag
@@ -414,9 +414,7 @@ Public Class DALBEREX_SMTP
     Sub WriteSSL(ByVal message As String)
         Try
             Dim ASCII As New System.Text.ASCIIEncoding '11/21/07 need to write out message as Ascii characters
-            ' GetBytes replaces this array, so its size does not limit the message length.
-            Dim arrWriteBuffer(1024) As [Byte] 'Create a byte array to hold our write message to the server
-            arrWriteBuffer = ASCII.GetBytes(message) 'encode the message into a bye array
+            Dim arrWriteBuffer() As Byte = ASCII.GetBytes(message) 'encode the message into a byte array
             myssl.Write(arrWriteBuffer, 0, arrWriteBuffer.Length) 'write the message to the server
             tracemsg("SSLWRITE:" & message)
         Catch ex As Exception
@@ -425,8 +423,7 @@ Public Class DALBEREX_SMTP
     
     Sub Write(ByVal message As String)
         Dim ASCII As New System.Text.ASCIIEncoding '11/21/07 need to write out message as Ascii characters
-        Dim arrWriteBuffer(1024) As [Byte] 'Create a byte array to hold our write message to the server
-        arrWriteBuffer = ASCII.GetBytes(message) 'encode the message into a bye array
+        Dim arrWriteBuffer() As Byte = ASCII.GetBytes(message) 'encode the message into a byte array
         Dim ntk As NetworkStream = GetStream()
         ' Each plain write refreshes the stream that SMTPCLose later closes.
         myNetworkStream = ntk                  'save to close and destroy
@@ -495,7 +492,7 @@ Public Class DALBEREX_SMTP
             Do
                 numberOfBytesRead = myNetworkStream.Read(bytes, 0, bytes.Length)
 
-                data.AppendFormat("{0}", System.Text.Encoding.ASCII.GetString(bytes, 0, numberOfBytesRead))
+                data.Append(System.Text.Encoding.ASCII.GetString(bytes, 0, numberOfBytesRead))
             Loop While numberOfBytesRead > 0 AndAlso Not ReplyEnded(data.ToString)
             tracemsg("You received the following message : " & data.ToString)
         Else
@@ -511,7 +508,7 @@ Public Class DALBEREX_SMTP
             ' Incoming message may be received in one or more sections, until its last line.
             Do
                 numberOfBytesRead = myssl.Read(bytes, 0, bytes.Length)  ' read buffer from master
-                data.AppendFormat("{0}", System.Text.Encoding.ASCII.GetString(bytes, 0, numberOfBytesRead))
+                data.Append(System.Text.Encoding.ASCII.GetString(bytes, 0, numberOfBytesRead))
             Loop While numberOfBytesRead > 0 AndAlso Not ReplyEnded(data.ToString)
             tracemsg("You received the following message : " & data.ToString)
         Else
