@@ -26,7 +26,7 @@ Partial Class ConfigOptionsDlg
         Me.OK_Button = New System.Windows.Forms.Button
         Me.Cancel_Button = New System.Windows.Forms.Button
         Me.ProviderLabel = New System.Windows.Forms.Label
-        Me.ProviderPage = New TTexter.FirstInstall.MainPage1
+        Me.ProviderPage = New TTexter.FirstInstall.EmailProviderPage
         Me.TableLayoutPanel1.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -107,5 +107,5 @@ Partial Class ConfigOptionsDlg
     Friend WithEvents OK_Button As System.Windows.Forms.Button
     Friend WithEvents Cancel_Button As System.Windows.Forms.Button
     Friend WithEvents ProviderLabel As System.Windows.Forms.Label
-    Friend WithEvents ProviderPage As TTexter.FirstInstall.MainPage1
+    Friend WithEvents ProviderPage As TTexter.FirstInstall.EmailProviderPage
 End Class

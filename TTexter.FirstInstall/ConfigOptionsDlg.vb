@@ -1,8 +1,8 @@
 Imports TTexter.DataBase
 
 ''' <summary>
-''' The first-run setup: the e-mail provider (MainPage1) and what the program cannot run without.
-''' OK copies them into the settings it was given; an empty e-mail account is refused.
+''' The first-run setup: the e-mail provider (EmailProviderPage) and what the program cannot
+''' run without. OK copies them into the settings it was given; an empty e-mail account is refused.
 ''' </summary>
 Public Class ConfigOptionsDlg
     Private m_Settings As MySettings

@@ -1,12 +1,6 @@
-Imports Microsoft.VisualBasic
-Imports System
-Imports System.Drawing
-Imports System.ComponentModel
-Imports System.Windows.Forms
 Imports TTexter.DataBase
 
 Public Class EmailProvider
-    Private dlg As MainPage1
     Private Rb As RadioButton() = {}
     Private EM_Servers() As EM_SERVER_INFO
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
@@ -31,9 +25,9 @@ Public Class EmailProvider
             ReDim Rb(EM_Servers.Length)
             Me.SuspendLayout()
 
-            For Each kvp As EM_SERVER_INFO In EM_Servers
+            For Each server As EM_SERVER_INFO In EM_Servers
                 Rb(Cnt) = New RadioButton
-                Rb(Cnt).Text = kvp.Name
+                Rb(Cnt).Text = server.Name
                 Rb(Cnt).TabIndex = Cnt
                 Rb(Cnt).Name = "RadioButton" & Cnt
                 Rb(Cnt).AutoSize = True

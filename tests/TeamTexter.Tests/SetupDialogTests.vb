@@ -13,7 +13,7 @@ Public Class SetupDialogTests
         Dim expected As String() = {"Gmail", "Yahoo", "Outlook", "AOL", "Other"}
         Dim s As New MySettings
         Assert.Equal(expected, Choices(New EmailProvider(s)))
-        Dim page As New MainPage1
+        Dim page As New EmailProviderPage
         Assert.True(page.loadPage(s))
         Assert.Equal(expected, Choices(page))
 

@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class MainPage1
+Partial Class EmailProviderPage
     Inherits System.Windows.Forms.UserControl
 
     'UserControl overrides dispose to clean up the component list.
@@ -24,11 +24,11 @@ Partial Class MainPage1
     Private Sub InitializeComponent()
         Me.SuspendLayout()
         '
-        'MainPage1
+        'EmailProviderPage
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.Name = "MainPage1"
+        Me.Name = "EmailProviderPage"
         Me.Size = New System.Drawing.Size(408, 223)
         Me.ResumeLayout(False)
 

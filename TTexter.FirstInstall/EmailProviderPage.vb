@@ -1,6 +1,6 @@
 Imports TTexter.DataBase
 
-Public Class MainPage1
+Public Class EmailProviderPage
     Dim Rb() As RadioButton = {}
     Dim EM_Servers() As EM_SERVER_INFO
 
@@ -31,7 +31,7 @@ Public Class MainPage1
             Rb(i) = New RadioButton
             Rb(i).Text = s.Name
             Rb(i).TabIndex = i
-            Rb(i).Name = "RadioButton" & CStr(i)
+            Rb(i).Name = "RadioButton" & i
             Rb(i).AutoSize = True
             ' With two providers they sit at y 20 and 40, and "Other" at 60.
             Rb(i).Location = New Point(17, y)
@@ -46,7 +46,7 @@ Public Class MainPage1
         Rb(i) = New RadioButton
         Rb(i).Text = "Other"
         Rb(i).TabIndex = i
-        Rb(i).Name = "RadioButton" & CStr(i)
+        Rb(i).Name = "RadioButton" & i
         Rb(i).AutoSize = True
         Rb(i).Location = New Point(17, y)
         Rb(i).Size = New System.Drawing.Size(90, 17)
