@@ -1,7 +1,4 @@
 Imports TTexter.DataBase
-Imports TTexterPop3
-Imports TTexterSMTP
-Imports TTexterBackup
 Imports System.Threading
 
 Partial Public Class DispatchThread

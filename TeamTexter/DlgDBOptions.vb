@@ -1,8 +1,3 @@
-Imports TTexter.Collections
-Imports TTexter.Interfaces
-Imports TTexter.MsgTypes
-Imports TTexter.HLKeywords
-Imports TTexter.Licensing
 Imports TTexter
 
 Public Class DlgDBOptions

@@ -1,11 +1,7 @@
 Imports System.IO
 Imports System.Drawing.Printing
 Imports TTexter.DataBase
-Imports TTexter.TTMessage
-Imports TTexter.Backup
 Imports TTexter.FirstInstall
-Imports TTexter.PopEmail
-Imports TTexter.SMTPMail
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 

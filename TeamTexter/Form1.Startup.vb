@@ -1,14 +1,7 @@
 Imports System.Threading
-Imports System.data.oledb
+Imports System.Data.OleDb
 Imports TTexter
-Imports TTexter.Dispatcher
 Imports TTexter.DataBase
-Imports TTexter.Common
-Imports TTexter.Common.Dialog
-Imports TTexter.Common.Licensor
-Imports TTexter.Common.util
-
-Imports TTexter.Backup
 Imports TTexter.Test
 
 

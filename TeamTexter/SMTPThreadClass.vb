@@ -1,7 +1,6 @@
 Option Explicit On
 Imports System.Threading
 Imports System.Data.OleDb
-Imports TTexter.Support
 Imports TTexter.DataBase
 Imports Pop3
 
