@@ -23,13 +23,11 @@ Partial Public Class Form1
     Private Sub PrintMember(ByRef evv As PrintPageEventArgs, ByRef us As TTexter.DataBase.USER_INFO, ByRef yoffset As Integer)
         Dim rectPen As New Pen(Color.Black, 1)
 
-        Dim font1 As Font
         Dim fontsmall As Font
         Dim fontLarge As Font
         Dim fontXLarge As Font
         Dim rect1 As RectangleF
         Dim playerwidth As Integer
-        Dim nameheight As Integer
         Dim namerect As Rectangle
         Dim addressrect As Rectangle
         Dim phonerect As Rectangle
@@ -72,7 +70,7 @@ Partial Public Class Form1
 
         ' The width makes the name end at the card's right edge. For example, rect1.X 25 and width
         ' 800 give playerwidth 185 and width 640, ending at 825.
-        namerect = New Rectangle(playerwidth, CType(rect1.Y, Integer), CType(rect1.Width - playerwidth + rect1.X, Integer), CType(fontLarge.Height, Integer))
+        namerect = New Rectangle(playerwidth, CType(rect1.Y, Integer), CType(rect1.Width - playerwidth + rect1.X, Integer), fontLarge.Height)
         t1 = us.Name.FullName(False)
         evv.Graphics.DrawString(t1, fontLarge, Brushes.Black, New RectangleF(namerect.X, namerect.Y, namerect.Width, namerect.Height), format1)
 
@@ -176,13 +174,11 @@ Partial Public Class Form1
     Private Sub PrintMemberold(ByRef evv As PrintPageEventArgs, ByRef us As TTexter.DataBase.USER_INFO, ByRef yoffset As Integer)
         Dim rectPen As New Pen(Color.Black, 1)
 
-        Dim font1 As Font
         Dim fontsmall As Font
         Dim fontLarge As Font
         Dim fontXLarge As Font
         Dim rect1 As RectangleF
         Dim playerwidth As Integer
-        Dim nameheight As Integer
         Dim namerect As Rectangle
         Dim addressrect As Rectangle
         Dim phonerect As Rectangle
@@ -218,7 +214,7 @@ Partial Public Class Form1
             evv.Graphics.DrawString(t1, fontLarge, Brushes.Black, New RectangleF(rect1.X, rect1.Y + 50, 160, fontLarge.Height), playeralign)
         End If
 
-        namerect = New Rectangle(playerwidth, CType(rect1.Y, Integer), CType(rect1.Width - playerwidth + rect1.X, Integer), CType(fontLarge.Height, Integer))
+        namerect = New Rectangle(playerwidth, CType(rect1.Y, Integer), CType(rect1.Width - playerwidth + rect1.X, Integer), fontLarge.Height)
         t1 = us.Name.FullName(True)
         evv.Graphics.DrawString(t1, fontLarge, Brushes.Black, New RectangleF(namerect.X, namerect.Y, namerect.Width, namerect.Height), format1)
 

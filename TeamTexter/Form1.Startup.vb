@@ -48,7 +48,7 @@ Partial Public Class Form1
 
     Private Sub OpenToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenToolStripMenuItem1.Click
         ' The window is shown from the tray menu only when the IconInTaskBar option is set.
-        If (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).IconInTaskBar) Then Me.Show()
+        If (MSettings.g_Options.IconInTaskBar) Then Me.Show()
     End Sub
 
     Private Sub ExitToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem1.Click
@@ -56,7 +56,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub SysIcon_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SysIcon.DoubleClick
-        If (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).IconInTaskBar) Then
+        If (MSettings.g_Options.IconInTaskBar) Then
             SysIcon.Visible = False
             Me.Show()
         End If
@@ -116,14 +116,14 @@ Partial Public Class Form1
                     MsgBox("TeamTexter already running.", MsgBoxStyle.Exclamation, "Multi-Run ERROR")
                     End
                 End If
-                If (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).FirstTimeInit) Then
+                If (MSettings.g_Options.FirstTimeInit) Then
 
                     writeStatusOutput(0, 0, "First Time Initialization")
                     TC = New TTexter.FirstInstall.ConfigOptionsDlg(MSettings.g_Options)
 
                     If (TC.ShowDialog() = Windows.Forms.DialogResult.OK) Then
 
-                        CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).FirstTimeInit = False
+                        MSettings.g_Options.FirstTimeInit = False
                         MSettings.g_Options.save(MSettings.g_ConfigFileName)
 
                     Else
@@ -137,12 +137,12 @@ Partial Public Class Form1
             Case 2
                 ' The tree and views are built only once first-time setup has been saved. If the
                 ' configuration dialog was not accepted, this step does nothing.
-                If (Not (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).FirstTimeInit)) Then
+                If (Not (MSettings.g_Options.FirstTimeInit)) Then
 
                     writeStatusOutput(0, 0, "Initializing Forms Setup")
 
-                    StatusStrip1.Visible = (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).DispStatusStrip)
-                    ToolStrip1.Visible = (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).DispToolStrip)
+                    StatusStrip1.Visible = (MSettings.g_Options.DispStatusStrip)
+                    ToolStrip1.Visible = (MSettings.g_Options.DispToolStrip)
 
                     If (StatusStrip1.Visible) Then StatusBarToolStripMenuItem.Checked = True
                     If (ToolStrip1.Visible) Then ToolBarToolStripMenuItem.Checked = True
@@ -157,10 +157,10 @@ Partial Public Class Form1
                         hTreeIn = TreeView1.Nodes.Add("Messages")
                         hTreeIn.ImageIndex = 0
                         hTreeIn.SelectedImageIndex = 0
-                        MSettings.hTreeUser = TreeView1.Nodes.Add(CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).MemberName)
+                        MSettings.hTreeUser = TreeView1.Nodes.Add(MSettings.g_Options.MemberName)
                         MSettings.hTreeUser.ImageIndex = 2
                         MSettings.hTreeUser.SelectedImageIndex = 2
-                        MSettings.hTreeGroup = TreeView1.Nodes.Add(CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).GroupName)
+                        MSettings.hTreeGroup = TreeView1.Nodes.Add(MSettings.g_Options.GroupName)
                         MSettings.hTreeGroup.ImageIndex = 3
                         MSettings.hTreeGroup.SelectedImageIndex = 3
 
@@ -192,7 +192,7 @@ Partial Public Class Form1
 
                 DispatchTh = New DispatchThread(DBObj, Me)       'Start Dispatching Thread
                 ' Gives the dispatcher a reference to this form.
-                DispatchTh.m_pForm = CType(Me, Form1)
+                DispatchTh.m_pForm = Me
 
                 State += 1
                 ' From here on the timer ticks every 60000 ms. State is never advanced past 5, so
@@ -200,14 +200,14 @@ Partial Public Class Form1
                 StartupTimer.Interval = 60000
                 StartupTimer.Enabled = True
             Case 5
-                If (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).BackupReminder) Then
+                If (MSettings.g_Options.BackupReminder) Then
                     Dim curDate As Date
 
                     curDate = Now()
                     ' Whole days since the last backup. For example, a BackupDate ten days ago
                     ' with BackupDays of 7 gives 10 > 7, so the backup is overdue.
-                    rettime = CInt(DateDiff(DateInterval.Day, CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).BackupDate, curDate))
-                    If (rettime > CDbl(CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).BackupDays)) Then
+                    rettime = CInt(DateDiff(DateInterval.Day, MSettings.g_Options.BackupDate, curDate))
+                    If (rettime > CDbl(MSettings.g_Options.BackupDays)) Then
                         ' Once the backup is overdue, the message shows at once and BackupTimeCnt
                         ' is set to 60. The counter then counts down one per minute, so the
                         ' reminder repeats every 61 ticks, about 61 minutes.
@@ -287,12 +287,12 @@ Partial Public Class Form1
         Select Case treeopt
             ' Matching is by the root node's text, which is the configured MemberName or
             ' GroupName. Changing those names changes which nodes count as members or groups.
-            Case (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).MemberName)
-                m_PasteType = CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).MemberName
+            Case (MSettings.g_Options.MemberName)
+                m_PasteType = MSettings.g_Options.MemberName
                 m_PasteReady = True
                 m_PasteName = TreeView1.SelectedNode.Text
-            Case (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).GroupName)
-                m_PasteType = CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).GroupName
+            Case (MSettings.g_Options.GroupName)
+                m_PasteType = MSettings.g_Options.GroupName
                 m_PasteReady = True
                 m_PasteName = TreeView1.SelectedNode.Text
         End Select
@@ -311,7 +311,7 @@ Partial Public Class Form1
             Dim hGrp As TreeNode
 
             Select Case m_PasteType
-                Case (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).MemberName)
+                Case (MSettings.g_Options.MemberName)
                     writeStatusOutput(0, 0, "Paste Member")
 
                     u = DBObj.GetUser(m_PasteName)
@@ -343,7 +343,7 @@ Partial Public Class Form1
                             End If
                         End If
                     End If
-                Case (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).GroupName)
+                Case (MSettings.g_Options.GroupName)
                     writeStatusOutput(0, 0, "Paste Group")
 
                     g1 = DBObj.GetGroup(m_PasteName)
@@ -588,9 +588,9 @@ Partial Public Class Form1
 
         ' Any failure to load or draw the logo, such as a missing file or an unreadable image, is
         ' swallowed, and the banner prints without it.
-        If (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).ClubLogoFile <> "") Then
+        If (MSettings.g_Options.ClubLogoFile <> "") Then
             Try
-                Dim LogoBitmap As Bitmap = New Bitmap(CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).ClubLogoFile)
+                Dim LogoBitmap As Bitmap = New Bitmap(MSettings.g_Options.ClubLogoFile)
                 Dim rect As RectangleF = New RectangleF(0, 0, LogoBitmap.Width, LogoBitmap.Height)
                 Dim rect2 As RectangleF = New RectangleF(PageRect.X + 3, PageRect.Y + 3, PageRect.Height - 3, PageRect.Height - 3)
                 Dim ratio As Double
@@ -614,9 +614,9 @@ Partial Public Class Form1
 
             End Try
         End If
-        If (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).ClubLogoFile <> "") Then
+        If (MSettings.g_Options.ClubLogoFile <> "") Then
             Try
-                Dim LogoBitmap2 As Bitmap = New Bitmap(CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).ClubLogoFile)
+                Dim LogoBitmap2 As Bitmap = New Bitmap(MSettings.g_Options.ClubLogoFile)
                 Dim rect3 As RectangleF = New RectangleF(0, 0, LogoBitmap2.Width, LogoBitmap2.Height)
                 Dim X As Integer
                 Dim rect4 As RectangleF
@@ -645,7 +645,7 @@ Partial Public Class Form1
             End Try
         End If
 
-        PRtext = CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).ClubName
+        PRtext = MSettings.g_Options.ClubName
         ' The text column starts 100 units in from the left edge and stops 100 short of the banner
         ' width, leaving room for the logos. For X = 25 and Width = 800, pw is 125 and ph is 575,
         ' so text runs from 125 to 700.
@@ -655,12 +655,12 @@ Partial Public Class Form1
         STRFMT.Alignment = StringAlignment.Center
         evv.Graphics.DrawString(PRtext, HBoldFont, System.Drawing.Brushes.Black, New RectangleF(pw, PageRect.Y, ph, HBoldFont.Height), STRFMT)
 
-        PRtext = CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).ClubAddress1 & vbCrLf
-        If (CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).ClubAddress2 <> "") Then PRtext = PRtext & CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).ClubAddress2 & vbCrLf
-        PRtext = PRtext & CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).ClubCity & " " & CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).ClubState & " " & CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).ClubZip
+        PRtext = MSettings.g_Options.ClubAddress1 & vbCrLf
+        If (MSettings.g_Options.ClubAddress2 <> "") Then PRtext = PRtext & MSettings.g_Options.ClubAddress2 & vbCrLf
+        PRtext = PRtext & MSettings.g_Options.ClubCity & " " & MSettings.g_Options.ClubState & " " & MSettings.g_Options.ClubZip
         evv.Graphics.DrawString(PRtext, BoldFont, System.Drawing.Brushes.Black, New RectangleF(pw, PageRect.Y + HBoldFont.Height, ph, PageRect.Height - HBoldFont.Height), STRFMT)
 
-        PRtext = CType(MSettings.g_Options, DataBase.SYSTEM_OPTIONS).ClubDivision
+        PRtext = MSettings.g_Options.ClubDivision
         STRFMT.Alignment = StringAlignment.Near
         ' The division and the date share a line at y = PageRect.Height, just below the banner
         ' box. Each box width is estimated at 8 units per character.
