@@ -88,8 +88,6 @@ Partial Public Class DispatchThread
     End Sub
 
     Private Sub Dispatch()
-        Dim cmd As Boolean = False
-        Dim cnt2 As Integer = 0
         Dim str As String
 
         str = "Dispatch Thread " + c_Version + " Started"
@@ -108,7 +106,6 @@ Partial Public Class DispatchThread
 
         Status = EMAILTH_STATUS.Running
 
-        cnt2 = 1
         Try
 
             ' Each pass handles at most one message from each of the three queues. With InMsgQueue
@@ -127,8 +124,6 @@ Partial Public Class DispatchThread
                     ProcessDataMessage(mm)
                 End If
 
-                cnt2 = 2
-
                 If Not Pop3Thread Is Nothing Then
                     If Not Pop3Thread.MsgOutQue Is Nothing Then
                         If Pop3Thread.MsgOutQue.Count > 0 Then
@@ -139,8 +134,6 @@ Partial Public Class DispatchThread
                     End If
                 End If
 
-                cnt2 = 3
-
                 If Not SmtpThread Is Nothing Then
                     If Not SmtpThread.MsgOutQue Is Nothing Then
                         If SmtpThread.MsgOutQue.Count > 0 Then
@@ -148,12 +141,9 @@ Partial Public Class DispatchThread
                             mm = SmtpThread.MsgOutQue.Dequeue
                             ProcessDataMessage(mm)
                         End If
-                    Else
-                        cnt2 = 5
                     End If
                 End If
 
-                cnt2 = 4
             End While
 
             If m_Done Then
@@ -211,116 +201,115 @@ Partial Public Class DispatchThread
         End Try
     End Sub
 
-    Private Function FindGroupFromInput(ByRef Str3 As String) As GROUP_INFO
+    Private Function FindGroupFromInput(ByRef name As String) As GROUP_INFO
 
-        Dim ginfo2 As GROUP_INFO
+        Dim group As GROUP_INFO
 
-        ginfo2 = m_DBobj.LookupGroup(Str3.Trim)
-        If ginfo2 Is Nothing Then
+        group = m_DBobj.LookupGroup(name.Trim)
+        If group Is Nothing Then
             ' The retry has "%" appended to the trimmed text.
-            ginfo2 = m_DBobj.LookupGroup(Str3.Trim + "%")
+            group = m_DBobj.LookupGroup(name.Trim + "%")
         End If
 
-        Return ginfo2
+        Return group
     End Function
 
     ''' <summary>
-    ''' fl counts the leading words taken as the name. "Smith,John" counts as one word, and two
-    ''' plain words count as two, or one when only one word follows the first (that word is the
+    ''' nameWords counts the leading words taken as the name. "Smith,John" counts as one word, and
+    ''' two plain words count as two, or one when only one word follows the first (that word is the
     ''' message). The words after those are appended to outmsg.
     ''' </summary>
     Public Function FindUserFromInput(ByRef input As String, ByRef outmsg As String) As USER_INFO()
 
-        Dim sArr(), Str1, Str2 As String
-        Dim info2() As USER_INFO
-        Dim fl As Integer
+        Dim words(), firstName, lastName As String
+        Dim users() As USER_INFO
+        Dim nameWords As Integer
 
-        Str1 = input.Trim
-        sArr = DEFINES.StrTok(Str1, " ")
-        If sArr Is Nothing Then Return Nothing
-        fl = 0
+        words = DEFINES.StrTok(input.Trim, " ")
+        If words Is Nothing Then Return Nothing
+        nameWords = 0
 
-        Str1 = Nothing
-        Str2 = Nothing
+        firstName = Nothing
+        lastName = Nothing
 
         Try
 
-            If (sArr(0).Contains(",")) Then
+            If (words(0).Contains(",")) Then
 
-                Str1 = sArr(0).Trim
+                firstName = words(0).Trim
 
-                Dim sArr2 As String()
-                sArr2 = DEFINES.StrTok(Str1, ",")
+                Dim parts As String()
+                parts = DEFINES.StrTok(firstName, ",")
 
-                If (sArr2.Length = 2) Then
-                    Str2 = sArr2(0).Trim
-                    Str1 = sArr2(1).Trim
-                    fl = 1
+                If (parts.Length = 2) Then
+                    lastName = parts(0).Trim
+                    firstName = parts(1).Trim
+                    nameWords = 1
                 Else
 
-                    Str2 = sArr2(0).Trim
-                    If sArr.Length > 1 Then Str1 = sArr(1).Trim
+                    lastName = parts(0).Trim
+                    If words.Length > 1 Then firstName = words(1).Trim
                 End If
 
             Else
-                Str1 = sArr(0).Trim
+                firstName = words(0).Trim
                 ' With exactly two words, the second is left for the message text.
-                If (sArr.Length) > 2 Then
-                    Str2 = sArr(1).Trim
+                If (words.Length) > 2 Then
+                    lastName = words(1).Trim
                 End If
             End If
 
             ' Lookups try the two terms in both positions, then each term alone, stopping at the
             ' first hit.
-            info2 = m_DBobj.LookupUser(Str1 + "%", Nothing, Str2 + "%", Nothing)
-            If info2 Is Nothing Then
-                info2 = m_DBobj.LookupUser(Str2 + "%", Nothing, Str1 + "%", Nothing)
-                If info2 Is Nothing Then
-                    info2 = m_DBobj.LookupUser(Nothing, Nothing, Str1 + "%", Nothing)
-                    If info2 Is Nothing Then
-                        info2 = m_DBobj.LookupUser(Str1 + "%", Nothing, Nothing, Nothing)
-                        If Not info2 Is Nothing Then
-                            fl = 1
+            users = m_DBobj.LookupUser(firstName + "%", Nothing, lastName + "%", Nothing)
+            If users Is Nothing Then
+                users = m_DBobj.LookupUser(lastName + "%", Nothing, firstName + "%", Nothing)
+                If users Is Nothing Then
+                    users = m_DBobj.LookupUser(Nothing, Nothing, firstName + "%", Nothing)
+                    If users Is Nothing Then
+                        users = m_DBobj.LookupUser(firstName + "%", Nothing, Nothing, Nothing)
+                        If Not users Is Nothing Then
+                            nameWords = 1
                         End If
                     Else
-                        fl = 1
+                        nameWords = 1
                     End If
                 Else
-                    If fl = 0 Then fl = If(Str2 Is Nothing, 1, 2)
+                    If nameWords = 0 Then nameWords = If(lastName Is Nothing, 1, 2)
                 End If
             Else
-                If fl = 0 Then fl = If(Str2 Is Nothing, 1, 2)
+                If nameWords = 0 Then nameWords = If(lastName Is Nothing, 1, 2)
             End If
 
-            If info2 Is Nothing Then
-                Dim u1 As USER_INFO
+            If users Is Nothing Then
+                Dim user As USER_INFO
                 ' Nickname and player number are matched against the whole untrimmed input, and a
                 ' hit counts as one name word.
-                u1 = m_DBobj.LookupNickname(input)
-                If Not u1 Is Nothing Then
-                    ReDim Preserve info2(0)
-                    info2(0) = u1
-                    fl = 1
+                user = m_DBobj.LookupNickname(input)
+                If Not user Is Nothing Then
+                    ReDim Preserve users(0)
+                    users(0) = user
+                    nameWords = 1
                 End If
             End If
 
-            If info2 Is Nothing Then
-                Dim u1 As USER_INFO
-                u1 = m_DBobj.LookupPlayerNumber(input)
-                If Not u1 Is Nothing Then
-                    ReDim Preserve info2(0)
-                    info2(0) = u1
-                    fl = 1
+            If users Is Nothing Then
+                Dim user As USER_INFO
+                user = m_DBobj.LookupPlayerNumber(input)
+                If Not user Is Nothing Then
+                    ReDim Preserve users(0)
+                    users(0) = user
+                    nameWords = 1
                 End If
             End If
 
-            ' Example: "John Smith see you" with fl = 2 appends "see you".
-            If fl < sArr.Length Then
+            ' Example: "John Smith see you" with nameWords = 2 appends "see you".
+            If nameWords < words.Length Then
 
                 Dim cnt As Integer
-                For cnt = fl To sArr.Length - 1
-                    outmsg += sArr(cnt)
-                    If ((cnt + 1) <= (sArr.Length - 1)) Then
+                For cnt = nameWords To words.Length - 1
+                    outmsg += words(cnt)
+                    If ((cnt + 1) <= (words.Length - 1)) Then
                         outmsg += " "
                     End If
                 Next
@@ -329,33 +318,33 @@ Partial Public Class DispatchThread
             ' Input is rewritten to the first match's name, or to the parsed terms when nothing
             ' matched.
             input = ""
-            If info2 Is Nothing Then
-                If Not Str1 Is Nothing Then
-                    input = Str1
+            If users Is Nothing Then
+                If Not firstName Is Nothing Then
+                    input = firstName
                 End If
-                If Not Str2 Is Nothing Then
+                If Not lastName Is Nothing Then
                     If input <> "" Then
                         input = input + " "
                     End If
-                    input = input + Str2
+                    input = input + lastName
                 End If
             Else
-                If Not info2(0).Name.FirstName Is Nothing Then
-                    input = info2(0).Name.FirstName
+                If Not users(0).Name.FirstName Is Nothing Then
+                    input = users(0).Name.FirstName
                 End If
 
-                If Not info2(0).Name.LastName Is Nothing Then
+                If Not users(0).Name.LastName Is Nothing Then
                     If input <> "" Then
                         input = input + " "
                     End If
-                    input = input + info2(0).Name.LastName
+                    input = input + users(0).Name.LastName
                 End If
             End If
 
         Catch ex As Exception
 
         End Try
-        Return info2
+        Return users
 
     End Function
 

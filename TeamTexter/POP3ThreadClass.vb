@@ -379,18 +379,18 @@ Public Class POP3ThreadClass
                                 WriteToEmailAddress(parseEmail.From, "User not Found", prt)
                                 Exit Sub
                             End If
-                            Dim prt2 As String = ""
+                            Dim changes As String = ""
                             regUser.Status = USER_STATUS.UT_MODIFY
                             If (bodyReplyImage IsNot Nothing) Then
                                 regUser.PhotoImage = bodyReplyImage
-                                prt2 = prt2 & "Update Photo Image" & vbCrLf
+                                changes = changes & "Update Photo Image" & vbCrLf
                                 defImage = True
                             End If
 
                             Try
                                 m_Dobj.ModUser(regUser)
                                 ModTreeMember(regUser)
-                                prt = String.Format("Profile {0} Updated From Address <{1}> {2}", regUser.Name.FullName(True), parseEmail.From.Address, vbCrLf & prt2)
+                                prt = String.Format("Profile {0} Updated From Address <{1}> {2}", regUser.Name.FullName(True), parseEmail.From.Address, vbCrLf & changes)
                             Catch myError As Exception
                                 prt = myError.Message
                                 WriteToLog(ALERT_LEVEL.OFF, prt)
@@ -401,7 +401,7 @@ Public Class POP3ThreadClass
                             If regUser Is Nothing Then
                                 'We want to make sure we replace a temp user
                                 Dim us() As USER_INFO = Nothing
-                                Dim array As String = Nothing
+                                Dim rest As String = Nothing
                                 If (ParmData.Length = 0) Then
                                     If (parseEmail.From.DisplayName <> "") Then
                                         ParmData = parseEmail.From.DisplayName
@@ -417,7 +417,7 @@ Public Class POP3ThreadClass
                                     End If
                                 End If
                                 Dim nameInput As String = ParmData
-                                us = FindUserFromInput(nameInput, array)
+                                us = FindUserFromInput(nameInput, rest)
                                 If (Not us Is Nothing) Then
                                     If (us.Length = 1) Then
                                         ' A member already reached at another address of this kind
@@ -438,7 +438,7 @@ Public Class POP3ThreadClass
                                     End If
                                 End If
                             End If
-                            Dim prt2 As String = ""
+                            Dim changes As String = ""
                             If (regUser Is Nothing) Then
                                 regUser = New USER_INFO
                                 regUser.Name.SetName(ParmData)
@@ -448,19 +448,19 @@ Public Class POP3ThreadClass
                             End If
                             If (bodyReplyImage IsNot Nothing) Then
                                 regUser.PhotoImage = bodyReplyImage
-                                prt2 = prt2 & "Update Photo Image" & vbCrLf
+                                changes = changes & "Update Photo Image" & vbCrLf
                                 If (regUser.Status = USER_STATUS.UT_MODIFY) Then
                                     defImage = True
                                 End If
                             End If
                             If (parseEmail.From.isPhone) Then
                                 If (regUser.CellPhoneNumber <> parseEmail.From.User) Then
-                                    prt2 = prt2 & "Update Cell Number" & vbCrLf
+                                    changes = changes & "Update Cell Number" & vbCrLf
                                 End If
                                 regUser.CellPhoneNumber = parseEmail.From.User
                                 Dim provide As String = GetProvider(parseEmail.From.Host)
                                 If Not (regUser.CellProvider = provide) And defImage = False Then
-                                    prt2 = prt2 & "Update Cell Provider" & vbCrLf
+                                    changes = changes & "Update Cell Provider" & vbCrLf
                                     regUser.CellProvider = provide
                                 End If
                                 regUser.Text_Send = True
@@ -469,7 +469,7 @@ Public Class POP3ThreadClass
                                 End If
                             Else
                                 If (regUser.Email_Address <> parseEmail.From.Address) Then
-                                    prt2 = prt2 & "Update Email Address" & vbCrLf
+                                    changes = changes & "Update Email Address" & vbCrLf
                                 End If
                                 regUser.Email_Address = parseEmail.From.Address
                                 If (regUser.Description = "") Then
@@ -484,7 +484,7 @@ Public Class POP3ThreadClass
                                 Else
                                     m_Dobj.ModUser(regUser)
                                     ModTreeMember(regUser)
-                                    prt = String.Format("Profile {0} Updated From Address <{1}> {2}", regUser.Name.FullName(True), parseEmail.From.Address, vbCrLf & prt2)
+                                    prt = String.Format("Profile {0} Updated From Address <{1}> {2}", regUser.Name.FullName(True), parseEmail.From.Address, vbCrLf & changes)
                                 End If
                             Catch myError As Exception
                                 prt = myError.Message
@@ -613,29 +613,29 @@ Public Class POP3ThreadClass
 #End Region
     Public Function FindUserFromInput(ByRef input As String, ByRef outmsg As String) As USER_INFO()
         Dim users() As USER_INFO = Nothing
-        Dim ind As Integer = 0
+        Dim nameWords As Integer = 0
         Dim first As String = Nothing
         Dim last As String = Nothing
-        Dim nameF() As String = StrTok(input.Trim, " ")
-        If (nameF Is Nothing) Then
+        Dim words() As String = StrTok(input.Trim, " ")
+        If (words Is Nothing) Then
             Return Nothing
         End If
         Try
             'now try for the name
-            If (nameF(0).Contains(",")) Then
-                Dim s() As String = StrTok(nameF(0).Trim, ",")
-                If (s.Length = 2) Then
-                    last = s(0).Trim
-                    first = s(1).Trim
-                    ind = 1
+            If (words(0).Contains(",")) Then
+                Dim parts() As String = StrTok(words(0).Trim, ",")
+                If (parts.Length = 2) Then
+                    last = parts(0).Trim
+                    first = parts(1).Trim
+                    nameWords = 1
                 Else
-                    last = s(0).Trim
-                    first = nameF(1).Trim
+                    last = parts(0).Trim
+                    first = words(1).Trim
                 End If
             Else
-                first = nameF(0).Trim
-                If (nameF.Length > 1) Then
-                    last = nameF(1).Trim
+                first = words(0).Trim
+                If (words.Length > 1) Then
+                    last = words(1).Trim
                 End If
             End If
             'first try looking for exact
@@ -650,16 +650,16 @@ Public Class POP3ThreadClass
                         If (users Is Nothing) Then
                             GoTo DoDamage
                         Else
-                            ind = 1
+                            nameWords = 1
                         End If
                     Else
-                        ind = 1
+                        nameWords = 1
                     End If
                 Else
-                    If (ind = 0) Then ind = 2
+                    If (nameWords = 0) Then nameWords = 2
                 End If
             Else
-                If (ind = 0) Then ind = 2
+                If (nameWords = 0) Then nameWords = 2
             End If
 DoDamage:
             'Then Nickname
@@ -668,7 +668,7 @@ DoDamage:
                 If Not (user Is Nothing) Then
                     ReDim Preserve users(0)
                     users(0) = user
-                    ind = 1
+                    nameWords = 1
                 End If
             End If
             If (users Is Nothing) Then
@@ -676,14 +676,14 @@ DoDamage:
                 If Not (user Is Nothing) Then
                     ReDim Preserve users(0)
                     users(0) = user
-                    ind = 1
+                    nameWords = 1
                 End If
             End If
             'at this point we have to modify the original string to return the message
-            If (ind < nameF.Length) Then
-                For i As Integer = ind To nameF.Length - 1
-                    outmsg = outmsg & nameF(i)
-                    If (i + 1 <= nameF.Length - 1) Then
+            If (nameWords < words.Length) Then
+                For i As Integer = nameWords To words.Length - 1
+                    outmsg = outmsg & words(i)
+                    If (i + 1 <= words.Length - 1) Then
                         outmsg = outmsg & " "
                     End If
                 Next
@@ -857,7 +857,7 @@ DoDamage:
                             End If
                         Case TTCOMANDS.REGISTER
                             Dim name As New USER_NAME_INFO
-                            Dim tp As String = ""
+                            Dim addressKind As String = ""
                             name.SetName(ParmData)
                             If (regUser Is Nothing) Then
                                 regUser = m_Dobj.GetUser(name.FullName(newUser))
@@ -873,13 +873,13 @@ DoDamage:
                                 regUser.CellPhoneNumber = parseEmail.From.User
                                 regUser.CellProvider = GetProvider(parseEmail.From.Host)
                                 regUser.Text_Send = True
-                                tp = "Text"
+                                addressKind = "Text"
                             Else
                                 regUser.Email_Address = parseEmail.From.Address
-                                tp = "Email"
+                                addressKind = "Email"
                             End If
                             If regUser.Description = "" Then
-                                regUser.Description = "Registered from " & tp & " Message"
+                                regUser.Description = "Registered from " & addressKind & " Message"
                             End If
                             If Not bodyReplyImage Is Nothing Then
                                 regUser.PhotoImage = bodyReplyImage
@@ -888,11 +888,11 @@ DoDamage:
                                 If (regUser.Status = USER_STATUS.UT_NEW_USER) Then
                                     m_Dobj.AddUser(regUser)
                                     AddTreeMember(regUser)
-                                    prt = String.Format("Registering {0} with {1} from {2} Address <{3}> on the {4} Messaging Service", regUser.Name.FullName(True), g_Options.ClubName, tp, parseEmail.From.Address, My.Application.Info.Title)
+                                    prt = String.Format("Registering {0} with {1} from {2} Address <{3}> on the {4} Messaging Service", regUser.Name.FullName(True), g_Options.ClubName, addressKind, parseEmail.From.Address, My.Application.Info.Title)
                                 Else
                                     m_Dobj.ModUser(regUser)
                                     ModTreeMember(regUser)
-                                    prt = String.Format("Profile {0} Updated with New {1} Address of <{2}>", regUser.Name.FullName(True), tp, parseEmail.From.Address)
+                                    prt = String.Format("Profile {0} Updated with New {1} Address of <{2}>", regUser.Name.FullName(True), addressKind, parseEmail.From.Address)
                                 End If
                             Catch myError As Exception
                                 prt = myError.Message
