@@ -507,8 +507,8 @@ Public Class AccessDBClass
     ''' </summary>
     Public Function GetAllUsersInGroup(ByRef names As String()) As ArrayList
         Dim GP As GROUP_INFO
-        ' New Byte(50) creates 51 elements, indices 0 to 50.
-        Dim Mask As Byte() = New Byte(50) {}
+        ' New Byte(MAX_GROUP) creates MAX_GROUP + 1 elements, indices 0 to MAX_GROUP.
+        Dim Mask As Byte() = New Byte(MAX_GROUP) {}
         Dim i As Integer
 
         For i = 0 To 49
@@ -517,9 +517,9 @@ Public Class AccessDBClass
         For Each g As String In names
             GP = GetGroup(g)
             If Not GP Is Nothing Then
-                ' GP.Index is used directly as a position in Mask, which has slots 0 to 50. A
-                ' group number outside that range throws here, outside any Try. The mask overload
-                ' reads only slots 0 to 49.
+                ' GP.Index is used directly as a position in Mask, which has slots 0 to MAX_GROUP.
+                ' A group number outside that range throws here, outside any Try. The mask
+                ' overload reads only slots 0 to 49.
                 Mask(GP.Index) = 1
             End If
         Next
@@ -560,7 +560,7 @@ Public Class AccessDBClass
                 dataAdapter.SelectCommand = CMD
                 dataAdapter.Fill(ds, "UsersTbl")
                 SQL_Table = ds.Tables(0)
-                ReDim Pic(50)
+                ReDim Pic(MAX_GROUP)
                 a = 0
                 If SQL_Table.Rows.Count > 0 Then
                     For Each rowitem In SQL_Table.Rows
@@ -621,7 +621,7 @@ Public Class AccessDBClass
                 dataAdapter.SelectCommand = CMD
                 dataAdapter.Fill(ds, "UsersTbl")
                 SQL_Table = ds.Tables(0)
-                ReDim Pic(50)
+                ReDim Pic(MAX_GROUP)
                 a = 0
                 If SQL_Table.Rows.Count > 0 Then
                     For Each rowitem In SQL_Table.Rows
