@@ -113,12 +113,12 @@ Public Class GroupAddUsers
 
     ''' <summary>
     ''' Returns the lowest free slot for a new group, or 0 when there are no groups. Group indexes
-    ''' must lie in 0..50 to fit gTmpIndx.
+    ''' must lie in 0..MAX_GROUP to fit gTmpIndx.
     ''' </summary>
     Public Function FindAvailableGroupIndex() As Integer
         Dim gTmp As TTexter.DataBase.GROUP_INFO
         Dim gTmpList As TTexter.DataBase.GROUP_INFO() = db.GetAllGroups
-        Dim gTmpIndx(50) As TTexter.DataBase.GROUP_INFO
+        Dim gTmpIndx(TTexter.DataBase.MAX_GROUP) As TTexter.DataBase.GROUP_INFO
         Dim I As Integer = -1
         Dim x As Integer
         Dim count As Integer = 0

@@ -15,10 +15,10 @@ Public Class UserPropDlg
     Private gPage As Integer = 0
     Private Status As MOD_LEVEL
     ''' <summary>
-    ''' Slots 0 to 50 are indexed by each group's Index. A Nothing slot means no group is loaded at
+    ''' Slots 0 to MAX_GROUP are indexed by each group's Index. A Nothing slot means no group is loaded at
     ''' that index.
     ''' </summary>
-    Private Groups(50) As TTexter.DataBase.GROUP_INFO
+    Private Groups(MAX_GROUP) As TTexter.DataBase.GROUP_INFO
     ''' <summary>
     ''' Matches the 190x190 PictureBox in the designer. The shorter image side is fitted to this
     ''' length.
@@ -271,9 +271,9 @@ Public Class UserPropDlg
 
 
     Public Function GetUserGroup() As Byte()
-        ' Returns 51 flags indexed by group Index, with 1 for each group in the member list. Items
+        ' Returns MAX_GROUP + 1 flags indexed by group Index, with 1 for each group in the member list. Items
         ' without a tag are skipped.
-        Dim gUserIndex(50) As Byte
+        Dim gUserIndex(MAX_GROUP) As Byte
         Dim item As ListViewItem
         Dim gInfo As GROUP_INFO
 
@@ -670,7 +670,7 @@ Public Class UserPropDlg
 
                 ' Build the mask for RemoveGroupFromUsers: slots 0 to 49 become 1, then the
                 ' deleted group's slot is cleared to 0.
-                gMask = New Byte(50) {}
+                gMask = New Byte(MAX_GROUP) {}
                 For i = 0 To 49
                     gMask(i) = 1
                 Next i
