@@ -287,8 +287,8 @@ Public Class InMessageView
                 item.ToolTipText = "Message Received"
             End If
         End If
-        Dim ents2 As New Pop3.Pop3MimeParse
-        Dim mel As DalberexMailMessage = ents2.ParseEmail(mail.RawEmail)
+        Dim parser As New Pop3.Pop3MimeParse
+        Dim mel As DalberexMailMessage = parser.ParseEmail(mail.RawEmail)
         If Not mel Is Nothing Then
             If mel.Priority = Net.Mail.MailPriority.High Then
                 item.ForeColor = Color.Red
@@ -332,53 +332,53 @@ Public Class InMessageView
                 End If ' End From Database
             End If ' End To
 
-            Dim sub2, msgstr As String
-            sub2 = Nothing : msgstr = Nothing
-            If mel.GetSubjectBody(sub2, msgstr) = True Then
-                If msgstr Is Nothing Then
-                    If sub2 Is Nothing Then msgstr = "****" Else msgstr = sub2
+            Dim body, subject As String
+            body = Nothing : subject = Nothing
+            If mel.GetSubjectBody(body, subject) = True Then
+                If subject Is Nothing Then
+                    If body Is Nothing Then subject = "****" Else subject = body
                 End If
-                If msgstr = "" Then ' Had to Add this for Multipart Messages
-                    msgstr = sub2 ' For Multipart messages sub2 is Message Body
+                If subject = "" Then ' Had to Add this for Multipart Messages
+                    subject = body ' For Multipart messages the body stands in
                 End If
             Else
                 If mel.Subject Is Nothing Then
                     If mel.MediaSubType = "html" Then
-                        msgstr = "HTML Message Without a Subject"
+                        subject = "HTML Message Without a Subject"
                     Else
-                        msgstr = mel.Body
-                        sub2 = (mel.Body)
+                        subject = mel.Body
+                        body = mel.Body
                     End If
                 Else
                     If mel.Subject = "" Then
                         If mel.Body = "" Then
-                            msgstr = sub2
+                            subject = body
                         Else
-                            msgstr = mel.Body
+                            subject = mel.Body
                         End If
-                        sub2 = (mel.Body)
+                        body = mel.Body
                     Else
-                        msgstr = mel.Subject
-                        sub2 = (mel.Body)
+                        subject = mel.Subject
+                        body = mel.Body
                     End If
                 End If
             End If
 
-            If msgstr Is Nothing Then msgstr = ""
+            If subject Is Nothing Then subject = ""
             ' Content is cut to 128 characters before CRLF pairs become spaces. A 300-character
             ' body shows its first 128 characters, and a lone CR or LF stays as it is.
-            If msgstr.Length > 128 Then
-                item.SubItems.Add(msgstr.Substring(0, 128).Replace(vbCrLf, " "))
+            If subject.Length > 128 Then
+                item.SubItems.Add(subject.Substring(0, 128).Replace(vbCrLf, " "))
             Else
-                item.SubItems.Add(msgstr.Replace(vbCrLf, " "))
+                item.SubItems.Add(subject.Replace(vbCrLf, " "))
             End If
             item.SubItems.Add(CStr(mel.DeliveryDate))
             ' The popup fires only for a newly fetched plain message (the POP3 worker leaves it
             ' NEW_MSG) while the main form is minimized and no wait cursor is showing. m_pForm is
             ' used here without the check WriteToStatus makes.
             If fetched AndAlso Me.Cursor = Cursors.Default AndAlso m_pForm.WindowState = FormWindowState.Minimized AndAlso mail.Stat = EMAIL_STATUS.NEW_MSG AndAlso mel.From IsNot Nothing Then
-                Dim tmps As String = CType(mel.From, Net.Mail.MailAddress).DisplayName()
-                PopupMessage(tmps, msgstr, sub2)
+                Dim fromName As String = mel.From.DisplayName
+                PopupMessage(fromName, subject, body)
             End If
 
         End If
