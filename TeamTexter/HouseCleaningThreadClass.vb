@@ -12,7 +12,7 @@ Public Class HouseCleaningThreadClass
     Private c_Version As String = "0.0.0.1"
     Private ErrorMsg As String
     Private DBObj As AccessDBClass
-    Public m_Run As Boolean
+    Public m_Stop As Boolean
     Private m_Thread As Thread
     Private InMsgQue As Queue
     Public OutQue As Queue
@@ -20,7 +20,7 @@ Public Class HouseCleaningThreadClass
     Public m_Kill As New ManualResetEvent(False)
     Public m_Done As New ManualResetEvent(False)
     Public m_Start As New ManualResetEvent(False)
-    Public m_InMessag As New ManualResetEvent(False)
+    Public m_InMessage As New ManualResetEvent(False)
     Public m_pForm As Form1
 
     ''' <summary>
@@ -28,7 +28,7 @@ Public Class HouseCleaningThreadClass
     ''' </summary>
     Sub New(ByRef db As AccessDBClass)
         DBObj = db
-        m_Run = False
+        m_Stop = False
         Try
             m_Thread = New Thread(AddressOf HouseThr)
             m_Thread.Start()
@@ -46,11 +46,11 @@ Public Class HouseCleaningThreadClass
 
 
     ''' <summary>
-    ''' Setting m_Run to True is the stop request. m_Done ends the 60 second wait at once. This
+    ''' Setting m_Stop to True is the stop request. m_Done ends the 60 second wait at once. This
     ''' blocks until HouseThr sets m_Kill.
     ''' </summary>
     Public Sub StopIt()
-        m_Run = True
+        m_Stop = True
         m_Done.Set()
         m_Kill.WaitOne()
     End Sub
@@ -59,9 +59,9 @@ Public Class HouseCleaningThreadClass
         Dim str As String
         Dim LastHr As Integer = 0
         Try
-            m_Run = False
-            InMsgQue = New QUEUE
-            OutQue = New QUEUE
+            m_Stop = False
+            InMsgQue = New Queue
+            OutQue = New Queue
             str = "Started " & c_Version & vbCrLf
             If (g_Options.DatabaseLog = True) Then
                 str = str & "  Database Log Enabled" & vbCrLf
@@ -78,7 +78,7 @@ Public Class HouseCleaningThreadClass
             WriteToLog(ALERT_LEVEL.LOG_DATABASE, str)
             m_Start.Set()
             LastHr = Now.Hour
-            Do While (Not Me.m_Run)
+            Do While (Not Me.m_Stop)
                 If (Me.m_Done.WaitOne(60000, True)) Then
                     Exit Do
                 End If
