@@ -104,24 +104,22 @@ Public Class ViewMemberPanel
         ' The list is cleared first so repeated calls don't duplicate rows.
         L_Groups.Items.Clear()
         Dim gInfo As TTexter.DataBase.GROUP_INFO
-        Dim group As TTexter.DataBase.GROUP_INFO()
-        group = DBObj.GetAllGroups()
+        Dim groups As TTexter.DataBase.GROUP_INFO()
+        groups = DBObj.GetAllGroups()
 
         Try
-            If Not (group Is Nothing) AndAlso group.Length > 0 Then
+            If Not (groups Is Nothing) AndAlso groups.Length > 0 Then
 
-                For Each gInfo In group
+                For Each gInfo In groups
                     Dim gid As Integer = gInfo.Index
-                    Dim tmp As New ListViewItem(gInfo.Name)
                     ' M_Groups needs an entry for every group Index, and a value of 1 marks
                     ' membership.
                     If M_Groups(gid) = 1 Then
-                        Dim user As New ListViewItem(gInfo.Name)
-                        user.Tag = gInfo
-                        user.StateImageIndex = 0
-                        user.SubItems.Add(gInfo.Description)
-                        L_Groups.Items.Add(user)
-                        tmp.ImageIndex = 1
+                        Dim item As New ListViewItem(gInfo.Name)
+                        item.Tag = gInfo
+                        item.StateImageIndex = 0
+                        item.SubItems.Add(gInfo.Description)
+                        L_Groups.Items.Add(item)
                     End If
                 Next
 
