@@ -5,14 +5,14 @@ Imports System.Windows.Forms
 Imports TTexter
 
 Public Class ListofGroupsView
-    Private g_TreeNode As TreeNode
+    Private m_TreeNode As TreeNode
     Public Sub New(ByRef nde As TreeNode)
 
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        g_TreeNode = nde
+        m_TreeNode = nde
         UpdateList()
     End Sub
 
@@ -75,7 +75,7 @@ Public Class ListofGroupsView
     Public Sub UpdateList()
         Me.ListView1.Items.Clear()
         Dim nd As TreeNode
-        For Each nd In g_TreeNode.Nodes
+        For Each nd In m_TreeNode.Nodes
             ' Each child node's Tag must hold a DataBase.GROUP_INFO, or CType throws.
             AddGroupToList(CType(nd.Tag, DataBase.GROUP_INFO))
         Next

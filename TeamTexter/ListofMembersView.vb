@@ -6,7 +6,7 @@ Partial Public Class ListofMembersView
     Private LargeImageList As ImageList
     Private SmallImageList As ImageList
 
-    Private g_TreeNode As TreeNode
+    Private m_TreeNode As TreeNode
     Private m_DisplayMode As Boolean = False
     ''' <summary>
     ''' Each child node of nde is one member, and its Tag must hold a USER_INFO; the list is built
@@ -18,7 +18,7 @@ Partial Public Class ListofMembersView
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        g_TreeNode = nde
+        m_TreeNode = nde
         Call UpdateList()
     End Sub
 
@@ -106,7 +106,7 @@ Partial Public Class ListofMembersView
 
             ' Any exception ends the loop, so members added before the failing node stay in the
             ' list and the rest are left out.
-            For Each n In g_TreeNode.Nodes
+            For Each n In m_TreeNode.Nodes
                 Call AddUserToList(CType(n.Tag, USER_INFO))
             Next
         Catch ex
