@@ -113,44 +113,43 @@ Public Class GroupAddUsers
 
     ''' <summary>
     ''' Returns the lowest free slot for a new group, or 0 when there are no groups. Group indexes
-    ''' must lie in 0..MAX_GROUP to fit gTmpIndx.
+    ''' must lie in 0..MAX_GROUP to fit their slots.
     ''' </summary>
     Public Function FindAvailableGroupIndex() As Integer
-        Dim gTmp As TTexter.DataBase.GROUP_INFO
-        Dim gTmpList As TTexter.DataBase.GROUP_INFO() = db.GetAllGroups
-        Dim gTmpIndx(TTexter.DataBase.MAX_GROUP) As TTexter.DataBase.GROUP_INFO
-        Dim I As Integer = -1
+        Dim group As TTexter.DataBase.GROUP_INFO
+        Dim groups As TTexter.DataBase.GROUP_INFO() = db.GetAllGroups
+        Dim slots(TTexter.DataBase.MAX_GROUP) As TTexter.DataBase.GROUP_INFO
         Dim x As Integer
-        Dim count As Integer = 0
+        Dim lastIndex As Integer = 0
 
-        If gTmpList Is Nothing Then
+        If groups Is Nothing Then
             Return 0
         End If
 
-        If gTmpList.Length > 0 Then
-            For Each gTmp In gTmpList
-                x = gTmp.Index
-                If gTmpIndx(x) Is Nothing Then
-                    gTmpIndx(x) = New TTexter.DataBase.GROUP_INFO
-                    gTmpIndx(x).Name = gTmp.Name
-                    gTmpIndx(x).Index = x
-                    ' count holds the index of the last new group read in list order, not the
+        If groups.Length > 0 Then
+            For Each group In groups
+                x = group.Index
+                If slots(x) Is Nothing Then
+                    slots(x) = New TTexter.DataBase.GROUP_INFO
+                    slots(x).Name = group.Name
+                    slots(x).Index = x
+                    ' lastIndex holds the index of the last new group read in list order, not the
                     ' highest index.
-                    count = x
+                    lastIndex = x
                 End If
             Next
         Else
             Return 0
         End If
 
-        ' Indexes 0,1,3 give 2; indexes 0,1,2 give 3. If no gap is found up to count+1 (at most
-        ' the last slot of gTmpIndx), -1 is returned.
-        For x = 0 To Math.Min(count + 1, gTmpIndx.Length - 1)
-            If gTmpIndx(x) Is Nothing Then
+        ' Indexes 0,1,3 give 2; indexes 0,1,2 give 3. If no gap is found up to lastIndex+1 (at
+        ' most the last slot), -1 is returned.
+        For x = 0 To Math.Min(lastIndex + 1, slots.Length - 1)
+            If slots(x) Is Nothing Then
                 Return x
             End If
         Next
-        Return I
+        Return -1
 
     End Function
 
@@ -184,15 +183,15 @@ Public Class GroupAddUsers
         ' This must run after AddGroup/ModGroup so gGroup.Index is set. Each user's Groups array
         ' is indexed by it, 1 for member and 0 for non-member.
         For Each item In UsersList.Items
-            Dim USER As TTexter.DataBase.USER_INFO = db.GetUser(item.Text)
-            USER.Groups(gGroup.Index) = 1
-            db.ModUser(USER)
+            Dim member As TTexter.DataBase.USER_INFO = db.GetUser(item.Text)
+            member.Groups(gGroup.Index) = 1
+            db.ModUser(member)
         Next
 
         For Each item In GroupsList.Items
-            Dim USER As TTexter.DataBase.USER_INFO = db.GetUser(item.Text)
-            USER.Groups(gGroup.Index) = 0
-            db.ModUser(USER)
+            Dim member As TTexter.DataBase.USER_INFO = db.GetUser(item.Text)
+            member.Groups(gGroup.Index) = 0
+            db.ModUser(member)
         Next
 
         Me.DialogResult = Windows.Forms.DialogResult.OK
