@@ -95,7 +95,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ModGroupProfile(ByRef gp As TTexter.DataBase.GROUP_INFO)
-        Dim m_AddUsers As New GroupAddUsers(DBObj, gp)
+        Dim groupDlg As New GroupAddUsers(DBObj, gp)
         Dim bModView As Boolean = False
         ' TreeView1.SelectedNode must be set here. bModView decides whether that node's text and
         ' Tag take the edited group after OK.
@@ -103,10 +103,10 @@ Partial Public Class Form1
             bModView = True
         End If
 
-        If m_AddUsers.ShowDialog() = DialogResult.OK Then
+        If groupDlg.ShowDialog() = DialogResult.OK Then
             If bModView = True Then
                 TreeView1.SelectedNode.Text = gp.Name
-                TreeView1.SelectedNode.Tag = m_AddUsers.GetGroup()
+                TreeView1.SelectedNode.Tag = groupDlg.GetGroup()
             End If
         End If
     End Sub
@@ -179,7 +179,7 @@ Partial Public Class Form1
 
     Private Sub MembersMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If DBObj Is Nothing Then Exit Sub
-        Dim m_AddUsers As GroupAddUsers
+        Dim groupDlg As GroupAddUsers
         ' Only group nodes open GroupAddUsers; the member and group root nodes fall through with
         ' no action.
         Select Case TreeView1.SelectedNode.Text
@@ -193,8 +193,8 @@ Partial Public Class Form1
             Case Else
                 ' a group is selected
                 'add users here
-                m_AddUsers = New GroupAddUsers(DBObj, TreeView1.SelectedNode.Text)
-                If m_AddUsers.ShowDialog() = DialogResult.OK Then
+                groupDlg = New GroupAddUsers(DBObj, TreeView1.SelectedNode.Text)
+                If groupDlg.ShowDialog() = DialogResult.OK Then
                     ' The refresh reads the node's Tag, so a group node must carry its GROUP_INFO
                     ' there.
                     ViewGroup.Display(CType(TreeView1.SelectedNode.Tag, TTexter.DataBase.GROUP_INFO))

@@ -307,7 +307,7 @@ Partial Public Class Form1
             Dim cd As ContactPropertyDlg
             Dim cont As DataBase.USER_INFO
             Dim g1, g2 As DataBase.GROUP_INFO
-            Dim g_m_Dlg As GroupAddUsers
+            Dim groupDlg As GroupAddUsers
             Dim hGrp As TreeNode
 
             Select Case m_PasteType
@@ -348,12 +348,12 @@ Partial Public Class Form1
 
                     g1 = DBObj.GetGroup(m_PasteName)
                     If (g1 IsNot Nothing) Then
-                        g_m_Dlg = New GroupAddUsers(DBObj, g1, DataBase.MOD_LEVEL.SCREEN_VIEW)
+                        groupDlg = New GroupAddUsers(DBObj, g1, DataBase.MOD_LEVEL.SCREEN_VIEW)
 
-                        g_m_Dlg.TextBox1.BackColor = Color.LightPink
+                        groupDlg.TextBox1.BackColor = Color.LightPink
 
-                        If (g_m_Dlg.ShowDialog() = Windows.Forms.DialogResult.OK) Then
-                            g2 = g_m_Dlg.GetGroup()
+                        If (groupDlg.ShowDialog() = Windows.Forms.DialogResult.OK) Then
+                            g2 = groupDlg.GetGroup()
 
                             ' The node's Tag holds the group record, and image 5 marks it as a
                             ' group.
