@@ -9,9 +9,9 @@ Public Class DlgDBOptions
     Dim SaveName As String
     Dim SaveNumber As String
     ''' <summary>
-    ''' Zero means the dialog adds a new option. o_section means it edits an existing one.
+    ''' ADD_DATA means the dialog adds a new option. o_section means it edits an existing one.
     ''' </summary>
-    Dim State As DataBase.MOD_LEVEL = 0
+    Dim State As DataBase.MOD_LEVEL = DataBase.MOD_LEVEL.ADD_DATA
 
 #Region " Windows Form Designer generated code "
 
@@ -89,7 +89,7 @@ Public Class DlgDBOptions
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         Dim opt As DataBase.OPTION_INFO
-        Dim op As DataBase.OPTION_INFO
+        Dim existing As DataBase.OPTION_INFO
         'Load the variables
         m_Option.Type = TextBox1.Text.ToUpper
         m_Option.Parm1 = TextBox2.Text
@@ -127,10 +127,10 @@ Public Class DlgDBOptions
 
         Else
             'Add new
-            op = db.GetOption(m_Option.Category, m_Option.Type)
+            existing = db.GetOption(m_Option.Category, m_Option.Type)
 
             ' In add mode an existing Type is refused rather than overwritten.
-            If op Is Nothing Then
+            If existing Is Nothing Then
                 db.AddOption(m_Option)
             Else
                 MsgBox(Label1.Text + " " + m_Option.Type + " Already exis", MsgBoxStyle.Information, "Error")
