@@ -99,7 +99,7 @@ Public Enum HDR_VAR
 End Enum
 
 ''' <summary>
-''' 0 is "add" (DlgDBOptions) and 1 is "modify" (ViewMemberPanel raises a literal 1).
+''' 0 is "add" (DlgDBOptions) and 1 is "modify" (ViewMemberPanel's group menu).
 ''' </summary>
 Public Enum MOD_LEVEL
     ADD_DATA = 0

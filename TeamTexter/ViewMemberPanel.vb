@@ -156,7 +156,7 @@ Public Class ViewMemberPanel
         For Each user In L_Groups.SelectedItems
             gInfo = user.Tag
             ' Command 1 means Modify, and it is raised once for each selected group.
-            RaiseEvent GroupMenu(1, gInfo)
+            RaiseEvent GroupMenu(TTexter.DataBase.MOD_LEVEL.SCREEN_MODIFY, gInfo)
         Next
     End Sub
 End Class
