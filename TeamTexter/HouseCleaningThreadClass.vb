@@ -10,7 +10,6 @@ Imports Pop3
 Public Class HouseCleaningThreadClass
 
     Private c_Version As String = "0.0.0.1"
-    Private ErrorMsg As String
     Private DBObj As AccessDBClass
     Public m_Stop As Boolean
     Private m_Thread As Thread

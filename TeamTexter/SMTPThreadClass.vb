@@ -19,7 +19,7 @@ Public Class SMTPThreadClass
     Public MsgOutQue As Queue = Queue.Synchronized(New Queue)
     Public MsgInQue As Queue = Queue.Synchronized(New Queue)
     Event MsgEvent(ByVal str As String)
-    Private ErrorMsg As String
+    Private LogText As String
     Private Smtp_Mail As TTexter.SMTP.DALBEREX_SMTP
     Private m_SetMsg As ManualResetEvent
     Public m_pForm As Form1
@@ -91,7 +91,6 @@ Public Class SMTPThreadClass
         Dim MailList() As MAILMESSAGE_DB
         Dim mail As MAILMESSAGE_DB
         Dim msg As DATA_MSG
-        Dim bDone As Boolean = True
         Dim retStr As String
         Try
             str = "SMTP Thread " & c_Version & " Started" & vbCrLf
@@ -191,7 +190,7 @@ Public Class SMTPThreadClass
 
     Private Function SendEmailMsg(ByRef mail As MAILMESSAGE_DB) As Boolean
         Try
-            Dim rawmail As String
+            Dim reply As String
             Dim str As String
             Dim Parser As New Pop3MimeParse
             Dim Email As DalberexMailMessage
@@ -199,19 +198,19 @@ Public Class SMTPThreadClass
             ' The envelope uses only the From address and the first To address. The raw text is
             ' sent unchanged.
             Try
-                rawmail = Smtp_Mail.SMTPSend(Email.From.Address, Email.ToAddr(0).Address, mail.RawEmail)
+                reply = Smtp_Mail.SMTPSend(Email.From.Address, Email.ToAddr(0).Address, mail.RawEmail)
             Catch ex As TTexter.SMTP.SMTPException
                 ' A refused message counts as a failed try. The session is ended, and the next
                 ' poll starts a new one for the messages still to send.
-                rawmail = ex.Message
+                reply = ex.Message
                 Try
                     Smtp_Mail.SMTPCLose()
                 Catch
                 End Try
                 Smtp_Mail = Nothing
             End Try
-            If (rawmail.Substring(0, 3) <> "250") Then
-                ErrorMsg = String.Format("Error {1} occurred when sending mail [{0}] ", Email.Subject, rawmail)
+            If (reply.Substring(0, 3) <> "250") Then
+                LogText = String.Format("Error {1} occurred when sending mail [{0}] ", Email.Subject, reply)
                 mail.RetryCnt = mail.RetryCnt + 1
                 ' The count is incremented before the test, so the sixth failed attempt (count 6)
                 ' marks the mail FAIL. Until then its status is unchanged.
@@ -225,13 +224,13 @@ Public Class SMTPThreadClass
                     str = Email.Subject
                 End If
 
-                ErrorMsg = String.Format("Message sent to {0} <{1}>", Email.ToAddr(0).DisplayName, str)
+                LogText = String.Format("Message sent to {0} <{1}>", Email.ToAddr(0).DisplayName, str)
                 mail.Stat = EMAIL_STATUS.SENT
             End If
             If (mail.Stat = EMAIL_STATUS.SENT) Then
-                Me.WriteToLog(ALERT_LEVEL.LOG_INFO, ErrorMsg)
+                Me.WriteToLog(ALERT_LEVEL.LOG_INFO, LogText)
             Else
-                WriteToLog(ALERT_LEVEL.LOG_FATAL, ErrorMsg)
+                WriteToLog(ALERT_LEVEL.LOG_FATAL, LogText)
             End If
             ' The record is saved after every attempt, so the retry count persists between polls.
             m_Dobj.UpdateMailMessage(mail)
