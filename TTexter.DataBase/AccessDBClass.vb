@@ -91,7 +91,7 @@ Public Class AccessDBClass
         Dim db_str As String
         Dim db_conn_str As String
 
-        Dim IsSQLServer As Boolean = False
+        Dim IsAccessFile As Boolean = False
 
         ' Returns Failed without creating a connection when m_Opt is Nothing.
         If m_Opt Is Nothing Then
@@ -100,27 +100,27 @@ Public Class AccessDBClass
 
         db_str = m_Opt.DatabaseName
 
-        Dim strlist As String()
-        Dim strlist2 As String()
+        Dim colonParts As String()
+        Dim dotParts As String()
 
         Try
             DbConn = New OleDbConnection
-            strlist = m_Opt.DatabaseName.Split(":"c)
-            If strlist.Length <= 1 Then
+            colonParts = m_Opt.DatabaseName.Split(":"c)
+            If colonParts.Length <= 1 Then
                 db_str = m_Opt.DatabaseName
             End If
 
-            strlist2 = db_str.Split("."c)
-            If strlist2.Length > 1 Then
-                If strlist2(strlist2.Length - 1).ToUpper = "MDB" Then
-                    IsSQLServer = True
+            dotParts = db_str.Split("."c)
+            If dotParts.Length > 1 Then
+                If dotParts(dotParts.Length - 1).ToUpper = "MDB" Then
+                    IsAccessFile = True
                 End If
             End If
-            If IsSQLServer Then
-                Dim filename As New FileInfo(db_str)
+            If IsAccessFile Then
+                Dim file As New FileInfo(db_str)
                 ' For an .mdb name the file must exist; otherwise the method returns Failed with
                 ' the path in g_exceptionmessage.
-                If Not filename.Exists() Then
+                If Not file.Exists() Then
                     g_exceptionmessage = "DB File " + db_str + "Does not Exist"
                     Return RETURN_CODE.Failed
                 End If
@@ -534,7 +534,7 @@ Public Class AccessDBClass
         Dim res As Byte
         Dim rowitem As System.Data.DataRow
         Dim CMD As OleDbCommand
-        Dim Pic() As Byte
+        Dim UserGroups() As Byte
         Dim UNAME As String
         Str = "Select IndexID,Groups from UsersTbl"
 
@@ -560,20 +560,19 @@ Public Class AccessDBClass
                 dataAdapter.SelectCommand = CMD
                 dataAdapter.Fill(ds, "UsersTbl")
                 SQL_Table = ds.Tables(0)
-                ReDim Pic(MAX_GROUP)
                 a = 0
                 If SQL_Table.Rows.Count > 0 Then
                     For Each rowitem In SQL_Table.Rows
                         UNAME = CStr(rowitem("IndexID"))
                         ' A null IndexID or Groups column throws InvalidCastException here. Only
                         ' OleDbException is caught, so that exception leaves the method.
-                        Pic = CType(rowitem("Groups"), Byte())
+                        UserGroups = CType(rowitem("Groups"), Byte())
                         res = 0
                         For a = 0 To 49
                             ' A user is included when any of the first 50 bytes is nonzero in both
                             ' Mask and the user's Groups value. Both arrays need at least 50
                             ' elements; a shorter one throws out of the method.
-                            If Not (Mask(a) And Pic(a)) = 0 Then
+                            If Not (Mask(a) And UserGroups(a)) = 0 Then
                                 res = 1
                                 Exit For
                             End If
@@ -600,7 +599,7 @@ Public Class AccessDBClass
 
     Public Function RemoveGroupFromUsers(ByRef Mask As Byte())
         Dim ret As Integer
-        Dim Pic() As Byte
+        Dim UserGroups() As Byte
         Dim SQL_Table As DataTable = Nothing
         Dim Str As String
         Dim a As Integer
@@ -621,20 +620,19 @@ Public Class AccessDBClass
                 dataAdapter.SelectCommand = CMD
                 dataAdapter.Fill(ds, "UsersTbl")
                 SQL_Table = ds.Tables(0)
-                ReDim Pic(MAX_GROUP)
                 a = 0
                 If SQL_Table.Rows.Count > 0 Then
                     For Each rowitem In SQL_Table.Rows
-                        Pic = CType(rowitem("Groups"), Byte())
+                        UserGroups = CType(rowitem("Groups"), Byte())
                         For a = 0 To 49
                             ' This is a bitwise AND per byte. A user keeps a group byte only where
                             ' Mask is also nonzero, so Mask must be zero at the groups to drop and
                             ' nonzero at the groups to keep. For example, user byte 1 with Mask
                             ' byte 0 gives 0, and with Mask byte 1 gives 1.
-                            Pic(a) = (Mask(a) And Pic(a))
+                            UserGroups(a) = (Mask(a) And UserGroups(a))
                         Next
                         CMD = New OleDbCommand("Update UsersTbl Set Groups = @GROUPS WHERE IndexID = @INDEX", DbConn)
-                        CMD.Parameters.Add("@GROUPS", OleDbType.Binary, 50).Value = Pic
+                        CMD.Parameters.Add("@GROUPS", OleDbType.Binary, 50).Value = UserGroups
                         CMD.Parameters.Add("@INDEX", OleDbType.VarChar, 50).Value = rowitem("IndexID")
                         If DbConn.State = ConnectionState.Closed Then DbConn.Open()
                         CMD.ExecuteNonQuery()
