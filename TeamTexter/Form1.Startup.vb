@@ -301,44 +301,44 @@ Partial Public Class Form1
     End Sub
     Private Sub PasteItemToTree()
         If (m_PasteReady) Then
-            Dim u As DataBase.USER_INFO
-            Dim md As UserPropDlg
-            Dim mem As DataBase.USER_INFO
-            Dim cd As ContactPropertyDlg
-            Dim cont As DataBase.USER_INFO
-            Dim g1, g2 As DataBase.GROUP_INFO
+            Dim source As DataBase.USER_INFO
+            Dim memberDlg As UserPropDlg
+            Dim member As DataBase.USER_INFO
+            Dim contactDlg As ContactPropertyDlg
+            Dim contact As DataBase.USER_INFO
+            Dim sourceGroup, newGroup As DataBase.GROUP_INFO
             Dim groupDlg As GroupAddUsers
-            Dim hGrp As TreeNode
+            Dim groupNode As TreeNode
 
             Select Case m_PasteType
                 Case (MSettings.g_Options.MemberName)
                     writeStatusOutput(0, 0, "Paste Member")
 
-                    u = DBObj.GetUser(m_PasteName)
-                    If (u IsNot Nothing) Then
+                    source = DBObj.GetUser(m_PasteName)
+                    If (source IsNot Nothing) Then
                         ' The copy starts from the stored record with FirstName blanked, so it
                         ' does not carry over the source's first name. The dialog's TextBox1 is
                         ' tinted pink to draw the eye to it.
-                        u.Name.FirstName = ""
+                        source.Name.FirstName = ""
                         ' uType "1" opens the member dialog. Every other type is edited as a
                         ' contact.
-                        If (u.uType = "1") Then
-                            md = New UserPropDlg(DBObj, u, DataBase.MOD_LEVEL.SCREEN_VIEW)
+                        If (source.uType = "1") Then
+                            memberDlg = New UserPropDlg(DBObj, source, DataBase.MOD_LEVEL.SCREEN_VIEW)
 
-                            md.TextBox1.BackColor = Color.LightPink
-                            If (md.ShowDialog() = Windows.Forms.DialogResult.OK) Then
+                            memberDlg.TextBox1.BackColor = Color.LightPink
+                            If (memberDlg.ShowDialog() = Windows.Forms.DialogResult.OK) Then
 
-                                mem = md.GetUser()
-                                MSettings.hTreeUser.Nodes.Add(MakeUserTreeNode(mem))
-                                ViewListOfMembers.AddUserToList(mem)
+                                member = memberDlg.GetUser()
+                                MSettings.hTreeUser.Nodes.Add(MakeUserTreeNode(member))
+                                ViewListOfMembers.AddUserToList(member)
                                 ViewGroup.Display(ViewGroup.GName.Text)
                             End If
                         Else
-                            cd = New ContactPropertyDlg(DBObj, u, DataBase.MOD_LEVEL.SCREEN_VIEW)
-                            If (cd.ShowDialog() = Windows.Forms.DialogResult.OK) Then
-                                cont = cd.GetUser()
-                                MSettings.hTreeUser.Nodes.Add(MakeUserTreeNode(cont))
-                                ViewListOfMembers.AddUserToList(cont)
+                            contactDlg = New ContactPropertyDlg(DBObj, source, DataBase.MOD_LEVEL.SCREEN_VIEW)
+                            If (contactDlg.ShowDialog() = Windows.Forms.DialogResult.OK) Then
+                                contact = contactDlg.GetUser()
+                                MSettings.hTreeUser.Nodes.Add(MakeUserTreeNode(contact))
+                                ViewListOfMembers.AddUserToList(contact)
                                 ViewGroup.Display(ViewGroup.GName.Text)
                             End If
                         End If
@@ -346,24 +346,24 @@ Partial Public Class Form1
                 Case (MSettings.g_Options.GroupName)
                     writeStatusOutput(0, 0, "Paste Group")
 
-                    g1 = DBObj.GetGroup(m_PasteName)
-                    If (g1 IsNot Nothing) Then
-                        groupDlg = New GroupAddUsers(DBObj, g1, DataBase.MOD_LEVEL.SCREEN_VIEW)
+                    sourceGroup = DBObj.GetGroup(m_PasteName)
+                    If (sourceGroup IsNot Nothing) Then
+                        groupDlg = New GroupAddUsers(DBObj, sourceGroup, DataBase.MOD_LEVEL.SCREEN_VIEW)
 
                         groupDlg.TextBox1.BackColor = Color.LightPink
 
                         If (groupDlg.ShowDialog() = Windows.Forms.DialogResult.OK) Then
-                            g2 = groupDlg.GetGroup()
+                            newGroup = groupDlg.GetGroup()
 
                             ' The node's Tag holds the group record, and image 5 marks it as a
                             ' group.
-                            hGrp = New TreeNode(g2.Name)
-                            hGrp.Tag = g2
+                            groupNode = New TreeNode(newGroup.Name)
+                            groupNode.Tag = newGroup
 
-                            hGrp.ImageIndex = 5
-                            hGrp.SelectedImageIndex = 5
-                            MSettings.hTreeGroup.Nodes.Add(hGrp)
-                            ViewListOfGroups.AddGroupToList(g2)
+                            groupNode.ImageIndex = 5
+                            groupNode.SelectedImageIndex = 5
+                            MSettings.hTreeGroup.Nodes.Add(groupNode)
+                            ViewListOfGroups.AddGroupToList(newGroup)
                         End If
                     End If
 
