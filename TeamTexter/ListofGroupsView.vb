@@ -94,22 +94,22 @@ Public Class ListofGroupsView
         End If
     End Sub
 
-    Public Sub AddGroupToList(ByRef ui As DataBase.GROUP_INFO)
+    Public Sub AddGroupToList(ByRef group As DataBase.GROUP_INFO)
 
-        Dim lv As New ListViewItem(ui.Name)
-        lv.SubItems.Add(ui.Description)
-        lv.ToolTipText = ui.Description
-        lv.Tag = ui
-        lv.StateImageIndex = 0
-        Me.ListView1.Items.Add(lv)
+        Dim item As New ListViewItem(group.Name)
+        item.SubItems.Add(group.Description)
+        item.ToolTipText = group.Description
+        item.Tag = group
+        item.StateImageIndex = 0
+        Me.ListView1.Items.Add(item)
     End Sub
 
     Private Sub ListView1_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView1.DoubleClick
-        Dim ui As ListViewItem
+        Dim item As ListViewItem
 
-        For Each ui In Me.ListView1.SelectedItems
+        For Each item In Me.ListView1.SelectedItems
             ' This raises the event once for each selected item.
-            RaiseEvent ModifyItem(CType(ui.Tag, DataBase.GROUP_INFO))
+            RaiseEvent ModifyItem(CType(item.Tag, DataBase.GROUP_INFO))
         Next
 
     End Sub
