@@ -16,12 +16,12 @@ Public Class ConnectionDlg
     ''' </summary>
     Dim Tick As Integer = Timeout
 
-    Dim Lv1 As ListViewItem
-    Dim Lv2 As ListViewItem
-    Dim Lv3 As ListViewItem
-    Dim Lv4 As ListViewItem
-    Dim Lv5 As ListViewItem
-    Dim Lv6 As ListViewItem
+    Dim SmtpLookupRow As ListViewItem
+    Dim SmtpLoginRow As ListViewItem
+    Dim SendRow As ListViewItem
+    Dim Pop3LookupRow As ListViewItem
+    Dim Pop3ConnectRow As ListViewItem
+    Dim ReceiveRow As ListViewItem
 
     Dim Opt As SYSTEM_OPTIONS
 
@@ -109,7 +109,7 @@ Public Class ConnectionDlg
     End Sub
 
     Private Sub StateMachine()
-        Dim M_Addresses As System.Net.IPAddress()
+        Dim addresses As System.Net.IPAddress()
         ' The timer stays off while a step runs. This way a Tick handled inside
         ' Application.DoEvents cannot enter StateMachine again.
         Timer1.Enabled = False
@@ -119,21 +119,21 @@ Public Class ConnectionDlg
             Select Case State
                 Case 0
                     Try
-                        Lv1 = New ListViewItem(String.Format("SMTP resolving name <{0}>", _
+                        SmtpLookupRow = New ListViewItem(String.Format("SMTP resolving name <{0}>", _
                                                              Opt.SMTPServer), 0)
-                        Lv1.SubItems.Add("Waitting")
-                        ListView1.Items.Add(Lv1)
+                        SmtpLookupRow.SubItems.Add("Waitting")
+                        ListView1.Items.Add(SmtpLookupRow)
                         Try
                             ' Lets the new "Waitting" row paint before the blocking DNS call.
                             Application.DoEvents()
-                            M_Addresses = Dns.GetHostAddresses(Opt.SMTPServer)
-                            If M_Addresses.Length > 0 Then
-                                Lv1.SubItems(1).Text = "Completed"
-                                Lv1.ImageIndex = 1
+                            addresses = Dns.GetHostAddresses(Opt.SMTPServer)
+                            If addresses.Length > 0 Then
+                                SmtpLookupRow.SubItems(1).Text = "Completed"
+                                SmtpLookupRow.ImageIndex = 1
                             End If
                         Catch ex As Exception
-                            Lv1.SubItems(1).Text = "Failed"
-                            Lv1.ImageIndex = 2
+                            SmtpLookupRow.SubItems(1).Text = "Failed"
+                            SmtpLookupRow.ImageIndex = 2
                             ' Set to 2 so the State += 1 below lands on 3. This skips the SMTP
                             ' login and the test send.
                             State = 2
@@ -151,12 +151,12 @@ Public Class ConnectionDlg
                 Case 1
                     Try
                         Smtp_Mail = New DALBEREX_SMTP()
-                        Lv2 = New ListViewItem( _
+                        SmtpLoginRow = New ListViewItem( _
                         String.Format("SMTP Connecting <{0}> on Port {1}", _
                             Opt.SMTPServer, Opt.SMTPPort), 0)
-                        Lv2.SubItems.Add("Waitting")
-                        Lv2.Tag = Smtp_Mail
-                        ListView1.Items.Add(Lv2)
+                        SmtpLoginRow.SubItems.Add("Waitting")
+                        SmtpLoginRow.Tag = Smtp_Mail
+                        ListView1.Items.Add(SmtpLoginRow)
                         Application.DoEvents()
                         If trace Then
                             Me.ErrorsMsg.SelectionColor = Color.Green
@@ -175,11 +175,11 @@ Public Class ConnectionDlg
                                 ' 235 is the SMTP reply for successful authentication. Any other
                                 ' reply counts as a failed login.
                                 If code.Substring(0, 3) <> "235" Then
-                                    Lv2.SubItems(1).Text = "Failed"
+                                    SmtpLoginRow.SubItems(1).Text = "Failed"
                                     ' Same jump as a failed lookup: State ends at 3 and the test
                                     ' send is skipped.
                                     State = 2
-                                    Lv2.ImageIndex = 2
+                                    SmtpLoginRow.ImageIndex = 2
                                     Me.ErrorsMsg.SelectionColor = Color.Green
                                     Me.ErrorsMsg.AppendText("SMTP Connecting" & vbCr)
                                     Me.ErrorsMsg.SelectionColor = Color.Red
@@ -190,12 +190,12 @@ Public Class ConnectionDlg
                                     ' 3 below.
                                     Exit Try
                                 End If
-                                Lv2.SubItems(1).Text = "Completed"
-                                Lv2.ImageIndex = 1
+                                SmtpLoginRow.SubItems(1).Text = "Completed"
+                                SmtpLoginRow.ImageIndex = 1
                             Catch ex As SMTPException
-                                Lv2.SubItems(1).Text = "Failed"
+                                SmtpLoginRow.SubItems(1).Text = "Failed"
                                 State = 2
-                                Lv2.ImageIndex = 2
+                                SmtpLoginRow.ImageIndex = 2
                                 Me.ErrorsMsg.SelectionColor = Color.Green
                                 Me.ErrorsMsg.AppendText("SMTP Connecting" & vbCr)
                                 Me.ErrorsMsg.SelectionColor = Color.Red
@@ -215,23 +215,23 @@ Public Class ConnectionDlg
                     Tick = Timeout
                 Case 2
                     Try
-                        Lv3 = New ListViewItem( _
+                        SendRow = New ListViewItem( _
                             String.Format("SMTP Send Test Message to <{0}>", _
                                           Opt.EmailAccount), 0)
-                        Lv3.SubItems.Add("Waitting")
-                        ListView1.Items.Add(Lv3)
-                        Lv3.ImageIndex = 1
+                        SendRow.SubItems.Add("Waitting")
+                        ListView1.Items.Add(SendRow)
+                        SendRow.ImageIndex = 1
                         Application.DoEvents()
                         Dim body_str As String = ".Msg This ia an e-mail message sent" & _
                                                  " automatically by TeamTexter while testing" & _
                                                  " the settings for your POP3 account."
                         If Smtp_Mail IsNot Nothing Then
                             If SMTPSendEmailMsg(Opt.EmailAccount, "Test Message", body_str) Then
-                                Lv3.SubItems(1).Text = "Completed"
-                                Lv3.ImageIndex = 1
+                                SendRow.SubItems(1).Text = "Completed"
+                                SendRow.ImageIndex = 1
                             Else
-                                Lv3.SubItems(1).Text = "Failed"
-                                Lv3.ImageIndex = 2
+                                SendRow.SubItems(1).Text = "Failed"
+                                SendRow.ImageIndex = 2
                                 Me.ErrorsMsg.SelectionColor = Color.Green
                                 Me.ErrorsMsg.AppendText("SMTP Send Test Message" & vbCr)
                                 Me.ErrorsMsg.SelectionColor = Color.Red
@@ -247,24 +247,24 @@ Public Class ConnectionDlg
                     State += 1
                     Tick = Timeout
                 Case 3
-                    Lv4 = New ListViewItem( _
+                    Pop3LookupRow = New ListViewItem( _
                                     String.Format("POP3 resolving name <{0}>", _
                                                                      Opt.POP3Server), 0)
-                    Lv4.SubItems.Add("Waitting")
-                    ListView1.Items.Add(Lv4)
+                    Pop3LookupRow.SubItems.Add("Waitting")
+                    ListView1.Items.Add(Pop3LookupRow)
                     Application.DoEvents()
                     Try
-                        M_Addresses = Dns.GetHostAddresses(Opt.POP3Server)
-                        If M_Addresses.Length > 0 Then
-                            Lv4.SubItems(1).Text = "Completed"
-                            Lv4.ImageIndex = 1
+                        addresses = Dns.GetHostAddresses(Opt.POP3Server)
+                        If addresses.Length > 0 Then
+                            Pop3LookupRow.SubItems(1).Text = "Completed"
+                            Pop3LookupRow.ImageIndex = 1
                         End If
                     Catch ex As Exception
-                        Lv4.SubItems(1).Text = "Failed"
+                        Pop3LookupRow.SubItems(1).Text = "Failed"
                         ' MDone stops the run after this step, so the POP3 connect is not
                         ' attempted.
                         MDone = True
-                        Lv4.ImageIndex = 2
+                        Pop3LookupRow.ImageIndex = 2
                         Me.ErrorsMsg.SelectionColor = Color.Green
                         Me.ErrorsMsg.AppendText("POP3 DNS Lookup Failed" & vbCr)
                         Me.ErrorsMsg.SelectionColor = Color.Red
@@ -273,11 +273,11 @@ Public Class ConnectionDlg
                     State += 1
                     Tick = Timeout
                 Case 4
-                    Lv5 = New ListViewItem( _
+                    Pop3ConnectRow = New ListViewItem( _
                         String.Format("POP3 Connecting <{0}> on Port {1}", _
                                       Opt.POP3Server, Opt.POP3Port), 0)
-                    Lv5.SubItems.Add("Waitting")
-                    ListView1.Items.Add(Lv5)
+                    Pop3ConnectRow.SubItems.Add("Waitting")
+                    ListView1.Items.Add(Pop3ConnectRow)
                     Application.DoEvents()
                     Try
 
@@ -286,35 +286,35 @@ Public Class ConnectionDlg
                                           Opt.POP3Password)
                         Try
                             Pop3_Mail.Connect()
-                            Lv5.SubItems(1).Text = "Completed"
-                            Lv5.ImageIndex = 1
+                            Pop3ConnectRow.SubItems(1).Text = "Completed"
+                            Pop3ConnectRow.ImageIndex = 1
                         Catch ex As Exception
-                            Lv5.SubItems(1).Text = "Failed"
+                            Pop3ConnectRow.SubItems(1).Text = "Failed"
                             ' Ends the run here, so the final row is not added.
                             MDone = True
-                            Lv5.ImageIndex = 2
+                            Pop3ConnectRow.ImageIndex = 2
                             Me.ErrorsMsg.SelectionColor = Color.Green
                             Me.ErrorsMsg.AppendText("Pop3 Connect Failed" & vbCr)
                             Me.ErrorsMsg.SelectionColor = Color.Red
                             Me.ErrorsMsg.AppendText(vbTab & ex.Message & vbCr & vbCr)
                         End Try
                     Catch ex As Exception
-                        Lv5.SubItems(1).Text = "Failed"
+                        Pop3ConnectRow.SubItems(1).Text = "Failed"
                         MDone = True
-                        Lv5.ImageIndex = 2
+                        Pop3ConnectRow.ImageIndex = 2
                     End Try
                     State += 1
                     Tick = Timeout
                 Case 5
                     Try
-                        Lv6 = New ListViewItem( _
+                        ReceiveRow = New ListViewItem( _
                                            String.Format("POP3 Receive Mail <{0}>", _
                                                                             Opt.POP3Server), 0)
-                        Lv6.SubItems.Add("Completed")
-                        ListView1.Items.Add(Lv6)
+                        ReceiveRow.SubItems.Add("Completed")
+                        ListView1.Items.Add(ReceiveRow)
                         State += 1
                         Tick = Timeout
-                        Lv6.ImageIndex = 1
+                        ReceiveRow.ImageIndex = 1
                         ' Ends the run. The next tick switches to the Errors tab if anything was
                         ' logged, and a later tick shows DONE and stops the timer.
                         MDone = True
