@@ -48,7 +48,11 @@ Partial Public Class Form1
 
     Private Sub OpenToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenToolStripMenuItem1.Click
         ' The window is shown from the tray menu only when the IconInTaskBar option is set.
-        If (MSettings.g_Options.IconInTaskBar) Then Me.Show()
+        If (MSettings.g_Options.IconInTaskBar) Then
+            Me.Show()
+            WindowState = FormWindowState.Normal
+            SysIcon.Visible = False
+        End If
     End Sub
 
     Private Sub ExitToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem1.Click
@@ -57,8 +61,9 @@ Partial Public Class Form1
 
     Private Sub SysIcon_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SysIcon.DoubleClick
         If (MSettings.g_Options.IconInTaskBar) Then
-            SysIcon.Visible = False
             Me.Show()
+            WindowState = FormWindowState.Normal
+            SysIcon.Visible = False
         End If
     End Sub
 

@@ -196,12 +196,12 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' With IconInTaskBar, a minimized window goes to the tray icon.
+    ''' With IconInTaskBar, a minimized window goes to the tray icon; while the icon shows, the
+    ''' window is in the tray, and the tray's Show (still minimized) does not hide it again.
     ''' </summary>
     Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
-        If WindowState = FormWindowState.Minimized AndAlso g_Options IsNot Nothing AndAlso g_Options.IconInTaskBar Then
+        If WindowState = FormWindowState.Minimized AndAlso g_Options IsNot Nothing AndAlso g_Options.IconInTaskBar AndAlso Not SysIcon.Visible Then
             Hide()
-            WindowState = FormWindowState.Normal
             SysIcon.Visible = True
         End If
     End Sub

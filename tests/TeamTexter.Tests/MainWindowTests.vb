@@ -63,6 +63,33 @@ Public Class MainWindowTests
         Assert.Equal("Activate", text)
     End Sub
     ''' <summary>
+    ''' With "Minimize to the tray icon", a minimized window leaves the screen (its X window is
+    ''' unmapped); the tray icon's double-click brings it back in its normal state.
+    ''' </summary>
+    <Fact>
+    Public Sub MinimizedToTheTrayTheWindowLeavesTheScreenUntilTheIconIsDoubleClicked()
+        Dim window As String = w.Run(Function() w.Form.Handle.ToString())
+        Dim mapState = Function()
+                           Using xwininfo As Process = Process.Start(New ProcessStartInfo("xwininfo", "-id " & window) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                               Return xwininfo.StandardOutput.ReadToEnd().Split(CChar(vbLf)).First(Function(l) l.Contains("Map State:")).Split(":"c)(1).Trim()
+                           End Using
+                       End Function
+        MSettings.g_Options.IconInTaskBar = True
+        Try
+            w.Run(Sub() w.Form.WindowState = FormWindowState.Minimized)
+            Assert.True(w.WaitFor(Function() mapState() = "IsUnMapped", 10))
+            w.Run(Sub() Priv(w.Form, "SysIcon_DoubleClick", Nothing, EventArgs.Empty))
+            Assert.True(w.WaitFor(Function() mapState() = "IsViewable", 10))
+            Assert.True(w.WaitFor(Function() w.Form.Visible AndAlso w.Form.WindowState = FormWindowState.Normal, 10))
+        Finally
+            MSettings.g_Options.IconInTaskBar = False
+            w.Run(Sub()
+                      w.Form.Show()
+                      w.Form.WindowState = FormWindowState.Normal
+                  End Sub)
+        End Try
+    End Sub
+    ''' <summary>
     ''' The connection test in Options meets the test server's self-signed certificate; its prompt
     ''' is answered "always accept", and OK keeps that choice.
     ''' </summary>
