@@ -47,12 +47,8 @@ Partial Public Class Form1
 
 
     Private Sub OpenToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenToolStripMenuItem1.Click
-        ' The window is shown from the tray menu only when the IconInTaskBar option is set.
-        If (MSettings.g_Options.IconInTaskBar) Then
-            Me.Show()
-            WindowState = FormWindowState.Normal
-            SysIcon.Visible = False
-        End If
+        ' The tray menu's Open restores the window as the icon's double-click does.
+        SysIcon_DoubleClick(sender, e)
     End Sub
 
     Private Sub ExitToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem1.Click
