@@ -89,9 +89,12 @@ Partial Public Class Form1
         If DispatchTh IsNot Nothing Then
             DispatchTh.StopIt()
         End If
+        ' Under Mono the icon is not in components, so it is disposed here, while the display is open.
+        SysIcon.Dispose()
         If g_Options IsNot Nothing AndAlso Not g_Options.FirstTimeInit Then
-            g_Options.DispStatusStrip = StatusStrip1.Visible
-            g_Options.DispToolStrip = ToolStrip1.Visible
+            ' In the tray the window is hidden and its bars read hidden, so their settings stay.
+            If Visible Then g_Options.DispStatusStrip = StatusStrip1.Visible
+            If Visible Then g_Options.DispToolStrip = ToolStrip1.Visible
             g_Options.save(g_Options.FName)
             Dim Opt As New CPanelOptions
             Opt.sp1Pos = Splitter1.SplitPosition
