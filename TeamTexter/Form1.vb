@@ -93,8 +93,10 @@ Partial Public Class Form1
         SysIcon.Dispose()
         If g_Options IsNot Nothing AndAlso Not g_Options.FirstTimeInit Then
             ' In the tray the window is hidden and its bars read hidden, so their settings stay.
-            If Visible Then g_Options.DispStatusStrip = StatusStrip1.Visible
-            If Visible Then g_Options.DispToolStrip = ToolStrip1.Visible
+            If Visible Then
+                g_Options.DispStatusStrip = StatusStrip1.Visible
+                g_Options.DispToolStrip = ToolStrip1.Visible
+            End If
             g_Options.save(g_Options.FName)
             Dim Opt As New CPanelOptions
             Opt.sp1Pos = Splitter1.SplitPosition
